@@ -1,0 +1,23 @@
+Namespace BusinessSecure
+Partial Public Class Coupons
+    Inherits Web.PageBase
+
+#Region " Web Form Designer Generated Code "
+
+    'This call is required by the Web Form Designer. 
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+
+    'NOTE: The following procedure is required by the Web Form Designer 
+    'Do not modify it using the code editor. 
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
+        'CODEGEN: This method call is required by the Web Form Designer 
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
+#End Region
+
+End Class
+End Namespace

@@ -1,0 +1,7 @@
+Option Strict On
+Option Explicit On
+
+Namespace ConsumerSecure
+Partial Public Class MyDiscountCard
+End Class
+End Namespace

@@ -1,0 +1,7 @@
+Option Strict On
+Option Explicit On
+
+Namespace ConsumerSecure
+Partial Public Class OrderConfirm
+End Class
+End Namespace

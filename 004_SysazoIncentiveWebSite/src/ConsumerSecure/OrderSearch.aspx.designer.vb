@@ -1,0 +1,7 @@
+Option Strict On
+Option Explicit On
+
+Namespace ConsumerSecure
+Partial Public Class OrderSearch
+End Class
+End Namespace

@@ -1,0 +1,7 @@
+Option Strict On
+Option Explicit On
+
+Namespace ConsumerSecure
+Partial Public Class ProductDetailBasic
+End Class
+End Namespace

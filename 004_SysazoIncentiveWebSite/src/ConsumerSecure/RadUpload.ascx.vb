@@ -1,0 +1,5 @@
+Namespace ConsumerSecure
+Partial Public Class RadUpload
+    Inherits Incentive.Web.UserControlBase
+End Class
+End Namespace

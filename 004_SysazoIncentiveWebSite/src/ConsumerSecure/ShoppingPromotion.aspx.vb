@@ -1,0 +1,5 @@
+Namespace ConsumerSecure
+Partial Public Class ShoppingPromotion
+    Inherits Web.PageBase
+End Class
+End Namespace

@@ -1,0 +1,96 @@
+Imports Sysazo.Incentive.Web.Site.UI.Interfaces
+Imports Sysazo.Incentive.Web.Site.Helper
+
+Namespace UI.Controls
+    ''' <summary>
+    ''' Push button with an optional keyboard shortcut and an optional unsaved-changes confirmation
+    ''' on click.
+    ''' </summary>
+    Public Class Button
+        Inherits System.Web.UI.WebControls.Button
+        Implements IShortcut
+
+        Dim m_strShortcutKey As String = ""
+        Dim m_strShortcutScript As String = ""
+        ''' <summary>
+        ''' Only acts when Global_IsDirty exists and is true. The click is cancelled unless the user
+        ''' confirms.
+        ''' </summary>
+        Dim m_strValidScript As String = "if (typeof(Global_IsDirty) != 'undefined') { if (Global_IsDirty == true) { if (!window.confirm('" & Resources.incentive.PageIsChanged & "')) { return false; } } }"
+        Dim m_blnValidateIsDirty As Boolean = False
+
+#Region "Constructor"
+
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
+        Public ReadOnly Property GetShortCutKey( _
+           ByVal Full As Boolean) As String
+            Get
+                If Full Then
+                    Return PageHelper.ShortcutPrefix & m_strShortcutKey
+                Else
+                    Return m_strShortcutKey
+                End If
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Stored upper-case, and the full shortcut becomes the tooltip. A Nothing value throws on
+        ''' ToUpper.
+        ''' </summary>
+        Public WriteOnly Property ShortcutKey() _
+           As String Implements IShortcut.ShortcutKey
+            Set(ByVal value As String)
+                m_strShortcutKey = value.ToUpper
+                Me.ToolTip = Me.GetShortCutKey(True)
+            End Set
+        End Property
+
+        Public Property ShortcutScript() _
+           As String Implements IShortcut.ShortcutScript
+            Get
+                If String.IsNullOrEmpty(m_strShortcutScript) Then
+                    ' Without an explicit script, the shortcut goes to PostBackUrl when set,
+                    ' otherwise it posts back as this button. The dirty check is not part of it.
+                    If Not String.IsNullOrEmpty(PostBackUrl) Then
+                        Return String.Format("document.location.href='{0}';", PostBackUrl)
+                    Else
+                        Return String.Format(Page.ClientScript.GetPostBackEventReference(Me, Nothing))
+                    End If
+                Else
+                    Return m_strShortcutScript
+                End If
+            End Get
+            Set(ByVal value As String)
+                m_strShortcutScript = value
+            End Set
+        End Property
+
+        Public Property ValidateIsDirty() As Boolean
+            Get
+                Return m_blnValidateIsDirty
+            End Get
+            Set(ByVal value As Boolean)
+                m_blnValidateIsDirty = value
+            End Set
+        End Property
+
+#End Region
+
+#Region " Protected Overides "
+
+        Protected Overrides Sub OnInit(ByVal e As System.EventArgs)
+            MyBase.OnInit(e)
+
+            ' Set ValidateIsDirty in markup, because the guard is prepended here at Init ahead of
+            ' any existing OnClientClick.
+            If Me.ValidateIsDirty Then Me.OnClientClick = m_strValidScript & Me.OnClientClick
+        End Sub
+
+#End Region
+
+    End Class
+
+End Namespace

@@ -1,0 +1,32 @@
+Imports System.Web.UI
+
+Namespace UI.Controls
+    Public Class Form
+        Inherits System.Web.UI.HtmlControls.HtmlForm
+
+#Region " Constructor "
+
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
+#End Region
+
+#Region " Shadows "
+        ''' <summary>
+        ''' The form posts back to the raw requested URL, keeping the path and query the browser
+        ''' used. id and name are always "aspnetForm", whatever the control ID.
+        ''' </summary>
+        Protected Overrides Sub RenderBeginTag(ByVal writer As System.Web.UI.HtmlTextWriter)
+            With writer
+                .AddAttribute("action", Context.Request.RawUrl)
+                .AddAttribute("enctype", Enctype)
+                .AddAttribute("method", Method)
+                .AddAttribute("id", "aspnetForm")
+                .AddAttribute("name", "aspnetForm")
+                .RenderBeginTag("form")
+            End With
+        End Sub
+#End Region
+    End Class
+End Namespace

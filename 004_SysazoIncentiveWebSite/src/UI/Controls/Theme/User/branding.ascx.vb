@@ -1,0 +1,6 @@
+Namespace UI.Controls.Theme.User
+    Partial Class Branding
+        Inherits UserControlBase
+
+    End Class
+End Namespace
