@@ -74,12 +74,12 @@ Partial Public Class AccessItem
     Protected Sub CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim ace As AccessControlEntry
 
-        ' User entries pass EntityID as the second constructor argument and group entries as the
-        ' first. EntityID must convert to an integer, or the conversion throws.
+        ' User entries pass EntityID as the first constructor argument and group entries as the
+        ' second. EntityID must convert to an integer, or the conversion throws.
         If Me.Type = AccessType.User Then
-            ace = New AccessControlEntry(Nothing, CType(Me.EntityID, Integer), Me.Access)
-        Else
             ace = New AccessControlEntry(CType(Me.EntityID, Integer), Nothing, Me.Access)
+        Else
+            ace = New AccessControlEntry(Nothing, CType(Me.EntityID, Integer), Me.Access)
         End If
 
 

@@ -107,9 +107,8 @@ Partial Public Class EditUserProfile
                 Dim strSetting As String = SettingsManager.Get(strSettingKey)
                 If Not String.IsNullOrEmpty(strSetting) Then
                     Dim arrSetting() As String = strSetting.Split("|".ToCharArray())
-                    ' The status is Yes only when the value splits into exactly two parts, e.g.
-                    ' "a|b". The plain user ID written on activation gives one part, so it shows
-                    ' No.
+                    ' The status is Yes only when the value splits into exactly two parts, the
+                    ' "userid|username" written on activation.
                     If arrSetting.Length = 2 Then
                         activatedStatus.Text = Resources.incentive.Yes
                     End If
@@ -299,7 +298,7 @@ Partial Public Class EditUserProfile
 
         UserManager.Update(UserManager.CurrentUser, False)
 
-        SettingsManager.Insert("mobile." & strPin, UserManager.CurrentUser.ID.ToString())
+        SettingsManager.Insert("mobile." & strPin, UserManager.CurrentUser.ID.ToString() & "|" & UserManager.CurrentUser.Username)
 
         ' If there is no user ID, this produces "userid=", which fails to parse, so the page
         ' reopens for the signed-in user.

@@ -36,12 +36,12 @@ Namespace UI.Pages
         ctlSearchCloud.LoadSearchTerms(Space.All, Nothing, 30, 50)
       End If
 
-      If SettingsManager.Get("showwiki", "1") <> "1" Then
-        rblSearch.Items.RemoveAt(1)
-      End If
-
       If SettingsManager.Get("showblog", "1") <> "1" Then
         rblSearch.Items.RemoveAt(2)
+      End If
+
+      If SettingsManager.Get("showwiki", "1") <> "1" Then
+        rblSearch.Items.RemoveAt(1)
       End If
 
       If SettingsManager.Get("showwidgetsonsearch", "1") <> "1" Then

@@ -62,7 +62,7 @@ Namespace UI.Pages
 
         System.IO.Directory.CreateDirectory(strTempWorkFolder)
 
-        ctlUpload.UploadedFile.SaveAs(strWorkFile, True)
+        uplFile.SaveAs(strWorkFile, True)
 
 
     End Sub
