@@ -448,7 +448,7 @@ WHERE ID = @ID";
       // is added but never referenced, which the command accepts.
       if (!UserManager.CurrentUser.IsAdmin)
       {
-        database.AddInParameter(dbCommand, "AccessMask", DbType.Int32, AccessMask.Admin);
+        database.AddInParameter(dbCommand, "AccessMask", DbType.Int32, AccessMask.Administer);
       }
       database.AddInParameter(dbCommand, "ID", DbType.Int32, ID);
       database.AddInParameter(dbCommand, "Templates", DbType.String, templates);

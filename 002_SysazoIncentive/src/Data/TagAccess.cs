@@ -9,7 +9,6 @@ using System.Data.Common;
 using Sysazo.Incentive.Helpers;
 using Sysazo.Incentive.Logic;
 using Sysazo.Incentive.Collections;
-using Sysazo.Incentive.Caching;
 
 namespace Sysazo.Incentive.Data
 {

@@ -853,7 +853,7 @@ DROP TABLE #UserAndGroupSearch";
 
 			// AccessType values are written as numbers into the SQL text. They are cast back to
 			// tinyint so that Fill can read them with GetByte.
-			DbCommand dbCommand = database.GetSqlStringCommand(String.Format(sql, (byte)AccessType.User, userWhereExpression, (byte)AccessType.Group, usergroupWhereExpression, sortExpression, rowLimiter));
+			DbCommand dbCommand = database.GetSqlStringCommand(String.Format(sql, (byte)AccessType.User, userWhereExpression, (byte)AccessType.UserGroup, usergroupWhereExpression, sortExpression, rowLimiter));
 			database.AddInParameter(dbCommand, "StartRow", DbType.Int32, startRow + 1);
 			database.AddInParameter(dbCommand, "EndRow", DbType.Int32, endRow);
 			if(!string.IsNullOrEmpty(query)) {
@@ -1033,7 +1033,7 @@ WHERE ID = @ID");
 		internal static bool RemoveUserGroupUser(int ID, AccessType type)
 		{
 			Database database = DatabaseHelper.CreateDatabase();
-			string colname = type.Equals(AccessType.Group) ? "UserGroupID" : "UserID";
+			string colname = type.Equals(AccessType.UserGroup) ? "UserGroupID" : "UserID";
 
 			const string sql = @"DELETE FROM dbo.UserGroupUser
 WHERE {0} = @ID";

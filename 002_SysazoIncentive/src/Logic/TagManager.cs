@@ -128,7 +128,7 @@ namespace Sysazo.Incentive.Logic
         {
             // The called overload has already set the weights, so the second call recomputes the
             // same values from the same counts.
-            IList<Tag> tags = GetTagCloud(contentID, count, orderBy, ContentType.Any);
+            IList<Tag> tags = GetTagCloud(contentID, count, orderBy, ContentType.All);
             SetRelativeWeight(tags);
 
             return tags;

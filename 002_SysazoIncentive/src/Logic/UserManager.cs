@@ -10,6 +10,7 @@ using Sysazo.Incentive.Data;
 using Sysazo.Incentive.Model;
 using Sysazo.Incentive.Collections;
 using Sysazo.Incentive.Exceptions;
+using SortDirection = Sysazo.Incentive.Model.SortDirection;
 
 namespace Sysazo.Incentive.Logic
 {
@@ -445,7 +446,7 @@ namespace Sysazo.Incentive.Logic
                     CreatedName = user.Name,
                     ModifiedName = user.Name,
                     Visible = true,
-                    AllowedChildren = ContentType.Content | ContentType.Structure | ContentType.Page
+                    AllowedChildren = ContentType.Comment | ContentType.File | ContentType.Article
                 };
                 ContentManager.Insert(profile, false);
 
@@ -460,7 +461,7 @@ namespace Sysazo.Incentive.Logic
 
                 // The owner's full-access entry can only be added after the insert, because
                 // user.ID is assigned by UserAccess.Insert. The list is then saved again in full.
-                acl.Add(new AccessControlEntry() { UserID = user.ID, AccessMask = AccessMask.Full });
+                acl.Add(new AccessControlEntry() { UserID = user.ID, AccessMask = AccessMask.All });
                 ContentManager.SetAccessControlList(profile.ID, acl, false, AccessMask.None);
 
                 ts.Complete();
