@@ -50,7 +50,7 @@ Public Class ServiceHelper
     <WebMethod()> _
     <ScriptMethod(ResponseFormat:=ResponseFormat.Json)> _
     Public Function AutoComplete(ByVal q As String, ByVal limit As Integer) As String
-        Dim list As IList(Of Tag) = ContentManager.GetSearchCloud(Space.Articles, q, limit)
+        Dim list As IList(Of Tag) = ContentManager.GetSearchCloud(Space.Wiki, q, limit)
 
         Dim sb As New StringBuilder
         sb.Append("[")
@@ -78,7 +78,7 @@ Public Class ServiceHelper
                 m_arrParentPages.Add(objItem.ID)
             Next
 
-            Dim colResult As List(Of Content) = ContentManager.GetChildren(RootPage, ContentType.Page, 0, 0, 0, m_colSortOrder)
+            Dim colResult As List(Of Content) = ContentManager.GetChildren(RootPage, ContentType.Article, 0, 0, 0, m_colSortOrder)
             Dim objPage As Content = ContentManager.Get(RootPage)
 
             If objPage IsNot Nothing Then
@@ -108,9 +108,9 @@ Public Class ServiceHelper
 
         m_objOutput.Append("[")
 
-        Dim colItems As List(Of Content) = ContentManager.GetChildren(intRoot, ContentType.Page, 0, 0, 0, m_colSortOrder)
+        Dim colItems As List(Of Content) = ContentManager.GetChildren(intRoot, ContentType.Article, 0, 0, 0, m_colSortOrder)
         For Each objItem As Content In colItems
-            Dim blnHasChildren As Boolean = ContentManager.GetChildren(objItem.ID, ContentType.Page).Count > 0
+            Dim blnHasChildren As Boolean = ContentManager.GetChildren(objItem.ID, ContentType.Article).Count > 0
 
             m_objOutput.AppendFormat("{{""text"": ""{0}"", ""link"": ""{1}""", Clean(objItem.Title), Clean(objItem.Url))
 

@@ -47,7 +47,7 @@ Public Class feedservice
 
             If blnIncludeHeader = True Then
                 arrOutput(0) = objPackage.Title
-                arrOutput(1) = objHelper.GetByline(objPackage, ChangeItemType.None)
+                arrOutput(1) = objHelper.GetByline(objPackage, ChangeItemType.ModifiedBy)
             End If
 
             Dim objItems As Incentive.Collections.PagedList(Of FeedItem) = FeedManager.GetFeedItemsByPackage(objPackage.ID, intPageIndex, intPageSize, intItemCount)

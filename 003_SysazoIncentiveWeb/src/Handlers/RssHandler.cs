@@ -87,12 +87,12 @@ namespace Sysazo.Incentive.Web.Handlers
                     IList<SortItem> sortItems = new List<SortItem>();
                     Query query = new Query();
 
-                    sortItems.Add(new SortItem(SortColumn.Modified, SortDirection.Desc));
+                    sortItems.Add(new SortItem(SortColumn.Modified, SortDirection.Descending));
 
                     switch (action)
                     {
                         case "all":
-                            query.ContentType = ContentType.All & ~ContentType.Thread;
+                            query.ContentType = ContentType.All & ~ContentType.Comment;
                             query.Space = Space.All;
                             break;
                         case "files":
@@ -102,11 +102,11 @@ namespace Sysazo.Incentive.Web.Handlers
                             query.ContentType = ContentType.Comment;
                             break;
                         case "blog":
-                            query.ContentType = ContentType.BlogPost | ContentType.Page;
+                            query.ContentType = ContentType.Post | ContentType.Article;
                             query.Space = Space.Blog;
                             break;
                         case "wiki":
-                            query.ContentType = ContentType.WikiArticle;
+                            query.ContentType = ContentType.Article;
                             query.Space = Space.Wiki;
                             break;
                     }
@@ -132,7 +132,7 @@ namespace Sysazo.Incentive.Web.Handlers
                            query.Space = Space.Blog;
                            if (action == "all") 
                            {
-                               query.ContentType = ContentType.Page;
+                               query.ContentType = ContentType.Article;
                            }
                            else 
                            {

@@ -78,11 +78,11 @@ namespace Sysazo.Incentive.Web.Helper
             switch (parent.ToLower())
             {
                 case "wiki":
-                    query.ContentType = ContentType.WikiDocumentContent;
+                    query.ContentType = ContentType.Article;
                     query.Space = Space.Wiki;
                     break;
                 case "blog":
-                    query.ContentType = ContentType.BlogContent;
+                    query.ContentType = ContentType.Post;
                     query.Space = Space.Blog;
                     break;
                 case "":
@@ -99,7 +99,7 @@ namespace Sysazo.Incentive.Web.Helper
                     break;
             }
 
-            if (contentType != ContentType.Root)
+            if (contentType != ContentType.None)
             {
                 query.ContentType = contentType;
             }
@@ -119,7 +119,7 @@ namespace Sysazo.Incentive.Web.Helper
 
         private static ContentType GetFilter(string filter)
         {
-            ContentType cType = ContentType.Root;
+            ContentType cType = ContentType.None;
             if (!string.IsNullOrEmpty(filter))
             {
                 foreach (char f in filter.ToCharArray())
@@ -127,13 +127,13 @@ namespace Sysazo.Incentive.Web.Helper
                     switch (f)
                     {
                         case 'A':
-                            cType = cType | ContentType.WikiArticle;
+                            cType = cType | ContentType.Article;
                             break;
                         case 'B':
-                            cType = cType | ContentType.BlogPost;
+                            cType = cType | ContentType.Post;
                             break;
                         case 'P':
-                            cType = cType | ContentType.Page;
+                            cType = cType | ContentType.Article;
                             break;
                         case 'D':
                             break;
@@ -146,7 +146,7 @@ namespace Sysazo.Incentive.Web.Helper
                             cType = cType | ContentType.File;
                             break;
                         case 'U':
-                            cType = cType | ContentType.Thread;
+                            cType = cType | ContentType.Comment;
                             break;
                         default:
                             break;
@@ -246,7 +246,7 @@ namespace Sysazo.Incentive.Web.Helper
         public static SortItem GetArticlesSortOrder(string sortOrder) {
             string col, dir;
             SortColumn sc = SortColumn.Title;
-            SortDirection sd = SortDirection.Asc;
+            SortDirection sd = SortDirection.Ascending;
 
             if (sortOrder.Split(';').Length == 2)
             {

@@ -142,13 +142,13 @@ Namespace Helper
             Dim strRE As String = ""
             If objContent.Parent IsNot Nothing Then
                 Select Case objContent.Type
-                    Case Model.ContentType.Image
+                    Case Model.ContentType.File
                         strRE = String.Format("{0} <a href=""{1}"" title=""{2}"">{2}</a> ", Resources.incentive.InString, objContent.Parent.Url, objContent.Parent.Title)
-                    Case Model.ContentType.Thread, Model.ContentType.Question
+                    Case Model.ContentType.Comment, Model.ContentType.Comment
                         strRE = String.Format("{0}<a href=""{1}"" title=""{2}"">{2}</a> ", Resources.incentive.Re, objContent.Parent.Url, objContent.Parent.Title)
                 End Select
             End If
-            If type = Model.ChangeItemType.Created Then
+            If type = Model.ChangeItemType.CreatedBy Then
                 Return String.Format("{0}{1}", strRE, GetChangedBy(objContent.CreatedBy, objContent.CreatedName, objContent.Created))
             Else
                 Return String.Format("{0}{1}", strRE, GetChangedBy(objContent.ModifiedBy, objContent.ModifiedName, objContent.Modified))
@@ -159,9 +159,9 @@ Namespace Helper
             Dim strRE As String = ""
             If objContent.Parent IsNot Nothing Then
                 Select Case objContent.Type
-                    Case Model.ContentType.Image
+                    Case Model.ContentType.File
                         strRE = String.Format("{0} <a href=""{1}"" title=""{2}"">{2}</a> ", Resources.incentive.InString, objContent.Parent.Url, objContent.Parent.Title)
-                    Case Model.ContentType.Thread, Model.ContentType.Question
+                    Case Model.ContentType.Comment, Model.ContentType.Comment
                         strRE = String.Format("{0}<a href=""{1}"" title=""{2}"">{2}</a> ", Resources.incentive.Re, objContent.Parent.Url, objContent.Parent.Title)
                 End Select
             End If

@@ -160,9 +160,9 @@ Namespace UI
                 ' Wiki and blog content pass their section name on for the meta data; all other
                 ' content passes none.
                 Select Case Me.CurrentContent.Type
-                    Case ContentType.Wikiitem
+                    Case ContentType.Article
                         ContentHelper.SetMetaInformation(Me, Me.CurrentContent, Global.Sysazo.Incentive.Web.Site.Resources.incentive.WikiCentral, Nothing)
-                    Case ContentType.Blogpost, ContentType.BlogPostsPage
+                    Case ContentType.Post, ContentType.Blog
                         ContentHelper.SetMetaInformation(Me, Me.CurrentContent, Global.Sysazo.Incentive.Web.Site.Resources.incentive.BlogSpace, Nothing)
                     Case Else
                         ContentHelper.SetMetaInformation(Me, Me.CurrentContent, Nothing, Nothing)

@@ -167,7 +167,7 @@ namespace Sysazo.Incentive.Web.UI.Macro
             Page pg = (Page)HttpContext.Current.CurrentHandler;
             if (!pg.Items.Contains("addedwidget"))
             {
-                if (addedWidgetTag || currentContent.Type == ContentType.ActionBlog || currentContent.Type == ContentType.Idea)
+                if (addedWidgetTag || currentContent.Type == ContentType.Blog || currentContent.Type == ContentType.Post)
                 {
                     Control frm = pg.Master.FindControl("form");
                     if (frm != null)

@@ -52,18 +52,18 @@ Partial Public Class AccessItem
     Public Property Access() As AccessMask
         Get
             Return CType(IIf(Me.chkRead.Checked, AccessMask.Read, 0) _
-                Or IIf(Me.chkModify.Checked, AccessMask.Update, 0) _
+                Or IIf(Me.chkModify.Checked, AccessMask.Write, 0) _
                 Or IIf(Me.chkCreate.Checked, AccessMask.Create, 0) _
                 Or IIf(Me.chkDelete.Checked, AccessMask.Delete, 0) _
-                Or IIf(Me.chkAdmin.Checked, AccessMask.Owner, 0), AccessMask)
+                Or IIf(Me.chkAdmin.Checked, AccessMask.Administer, 0), AccessMask)
         End Get
         Set(ByVal value As AccessMask)
             ' A box is checked only when every bit of its flag is present in the value.
             Me.chkRead.Checked = ((value And AccessMask.Read) = AccessMask.Read)
-            Me.chkModify.Checked = ((value And AccessMask.Update) = AccessMask.Update)
+            Me.chkModify.Checked = ((value And AccessMask.Write) = AccessMask.Write)
             Me.chkCreate.Checked = ((value And AccessMask.Create) = AccessMask.Create)
             Me.chkDelete.Checked = ((value And AccessMask.Delete) = AccessMask.Delete)
-            Me.chkAdmin.Checked = ((value And AccessMask.Owner) = AccessMask.Owner)
+            Me.chkAdmin.Checked = ((value And AccessMask.Administer) = AccessMask.Administer)
         End Set
     End Property
 

@@ -26,7 +26,7 @@ Namespace UI.Controls
             menu.Items.Add(New MenuItem(Nothing, Resources.incentive.Files, Nothing, Nothing, Nothing, Nothing))
 
             ' Either Update or Create rights on the current content allow uploading.
-            Dim blnCanUpload As Boolean = (ContentManager.HasAccess(CurrentContent.ID, AccessMask.Update) Or ContentManager.HasAccess(CurrentContent.ID, AccessMask.Create))
+            Dim blnCanUpload As Boolean = (ContentManager.HasAccess(CurrentContent.ID, AccessMask.Write) Or ContentManager.HasAccess(CurrentContent.ID, AccessMask.Create))
 
             ' show upload controls if user has edit rights
             If blnCanUpload Then
@@ -99,7 +99,7 @@ Namespace UI.Controls
                 With CType(e.Item.FindControl("anchorEdit"), HtmlAnchor)
                     ' Edit and delete rights are checked per file, not on the page that holds the
                     ' files.
-                    .Visible = ContentManager.HasAccess(objFile.ID, AccessMask.Update)
+                    .Visible = ContentManager.HasAccess(objFile.ID, AccessMask.Write)
                     ' The edit page is addressed by slug, not by numeric ID.
                     .HRef = String.Format("{0}pages/fileedit.aspx?id={1}", PathHelper.RootUrl(), objFile.Slug)
                 End With

@@ -77,7 +77,7 @@ Partial Class PageTools
             rootNotifications.Text = Resources.incentive.SubscribeString
 
             ' Feeds get no e-mail subscription item here and no print item below.
-            If CurrentContent.Type <> ContentType.Feed Then
+            If CurrentContent.Type <> ContentType.FeedPackage Then
 
                 If UserManager.CurrentUser IsNot Nothing Then
                     ' Users without a current user object or with ID -1 get no e-mail subscription
@@ -146,7 +146,7 @@ Partial Class PageTools
 
                 rootNotifications.Items.Add(rootDisplay)
 
-            ElseIf CurrentContent.Type = ContentType.Feed Then
+            ElseIf CurrentContent.Type = ContentType.FeedPackage Then
                 rootNotifications.Items.Add(New MenuItem(Nothing, CurrentContent.Title, Nothing, Nothing, String.Format("{0}feed/{1}/rss", IncentiveConfiguration.Current.RootUrl, CurrentContent.Slug), Nothing))
                 ContentHelper.AddRssLink(Page, String.Format("{0}feed/{1}/rss", IncentiveConfiguration.Current.RootUrl, CurrentContent.Slug), CurrentContent.Title)
             Else
@@ -173,7 +173,7 @@ Partial Class PageTools
             ' Every branch above adds at least one item, so the subscribe menu is never empty.
             Me.MenuReference.Items.Add(rootNotifications)
 
-            If CurrentContent.Type <> ContentType.Feed Then
+            If CurrentContent.Type <> ContentType.FeedPackage Then
 
                 'Add print button
                 Dim rootPrint As New MenuItem()

@@ -29,7 +29,7 @@ Public Class SubPages
 
         'Add submenu items
 
-        If ContentManager.HasAccess(CurrentContent.ID, AccessMask.Add) Then
+        If ContentManager.HasAccess(CurrentContent.ID, AccessMask.Create) Then
             Dim CreateItem As MenuItem
             If CurrentContent.AllowedChildren.HasValue AndAlso (CInt(CurrentContent.AllowedChildren.Value) And 1) = 1 Then
                 CreateItem = New MenuItem

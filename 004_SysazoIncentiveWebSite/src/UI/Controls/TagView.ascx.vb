@@ -95,11 +95,11 @@ Partial Class TagView
         Select Case Me.Type
             Case ContentType.Article
                 anchorTag.HRef = String.Format("{0}tag/{1}/{2}", PathHelper.RootUrl(), Me.Slug, e.Item.DataItem.ToString())
-            Case ContentType.Entry
+            Case ContentType.Post
                 anchorTag.HRef = String.Format("{0}tag/{1}/{2}", PathHelper.RootUrl(), ContentManager.Get(ContentID).Parent.Slug, e.Item.DataItem.ToString())
-            Case ContentType.Feed
+            Case ContentType.FeedPackage
                 anchorTag.HRef = String.Format("{0}feed/tag/{1}", PathHelper.RootUrl(), e.Item.DataItem.ToString())
-            Case ContentType.User
+            Case ContentType.Profile
                 anchorTag.HRef = String.Format("{0}user/tag/{1}", PathHelper.RootUrl(), e.Item.DataItem.ToString())
             Case Else
                 'Пока тэги есть только у троих. В остальных случаях - тэг ведёт на статьи.
@@ -122,7 +122,7 @@ Partial Class TagView
 
         m_objAccessMask = ContentManager.GetAccessMask(Me.ContentID)
 
-        If (Not ContentManager.HasAccess(AccessMask.Edit, m_objAccessMask)) Then
+        If (Not ContentManager.HasAccess(AccessMask.Write, m_objAccessMask)) Then
 
             anchorEdit.Visible = False
 
@@ -146,7 +146,7 @@ Partial Class TagView
 
         Else
 
-            Me.pnl1.Visible = ContentManager.HasAccess(AccessMask.Edit, m_objAccessMask)
+            Me.pnl1.Visible = ContentManager.HasAccess(AccessMask.Write, m_objAccessMask)
 
         End If
 

@@ -225,7 +225,7 @@ Namespace UI.Managers
 
             If arrAce.Length = 0 Then
                 ' An empty setting yields one entry with no group, user -1 and Modify.
-                lstAce.Add(New AccessControlEntry(Nothing, -1, AccessMask.Modify))
+                lstAce.Add(New AccessControlEntry(Nothing, -1, AccessMask.Write))
             Else
                 For Each strAce As String In arrAce
                     If Not String.IsNullOrEmpty(strAce) Then

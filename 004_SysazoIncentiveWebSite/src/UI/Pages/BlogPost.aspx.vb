@@ -23,7 +23,7 @@ Partial Public Class BlogPost
         ValidatePageRequest()
 
         ' Validate content type
-        ValidatePageRequest(Model.ContentType.BlogPost)
+        ValidatePageRequest(Model.ContentType.Post)
 
         ' Tag the page with the blog menu so that it is displayed correctly
         Dim _Master As MasterPages.site = CType(Master, MasterPages.site)
@@ -60,7 +60,7 @@ Partial Public Class BlogPost
 
         ' Hide the files if files are not allowed for this blog post, if there are no files to show,
         ' or if showing files on blogs is disabled
-        If Not (CurrentContent.AllowedChildren And Model.ContentType.File) = Model.ContentType.File OrElse (Not ContentManager.HasAccess(CurrentContent.Id, Model.AccessMask.List) AndAlso ContentManager.GetCount(CurrentContent.Id, Nothing, Model.ContentType.File) = 0) OrElse SettingsManager.Get("general.showfilesonblogs", "0") = "0" Then
+        If Not (CurrentContent.AllowedChildren And Model.ContentType.File) = Model.ContentType.File OrElse (Not ContentManager.HasAccess(CurrentContent.Id, Model.AccessMask.Read) AndAlso ContentManager.GetCount(CurrentContent.Id, Nothing, Model.ContentType.File) = 0) OrElse SettingsManager.Get("general.showfilesonblogs", "0") = "0" Then
             ctlFiles.Visible = False
             HiddenFilesClass = "class=""hiddenfiles"""
         End If
@@ -165,7 +165,7 @@ Partial Public Class BlogPost
 
         ' Retrieve the next or previous pages 
         anchorHome.HRef = CurrentContent.Parent.Url
-        Dim _ContentList As IList(Of Content) = ContentManager.GetChildren(CurrentContent.Parent.Id, Model.ContentType.[BlogPost])
+        Dim _ContentList As IList(Of Content) = ContentManager.GetChildren(CurrentContent.Parent.Id, Model.ContentType.Post)
         Dim _Next As Content = Nothing
         Dim _Previous As Content = Nothing
 

@@ -92,7 +92,7 @@ Namespace UI.Pages
         Private Sub LoadTags()
             ' Loads up to 50 tags from blog posts only, in cloud order. The tag links point under
             ' blog/tag/.
-            Dim lstTags As IList(Of Tag) = TagManager.GetTagCloud(Nothing, 50, Model.TagSortOrder.Cloud, ContentType.BlogPost)
+            Dim lstTags As IList(Of Tag) = TagManager.GetTagCloud(Nothing, 50, Model.TagSortOrder.Popularity, ContentType.Post)
             With ctrlTagCloud
                 .UseAnchor = True
                 .LinkRootUrl = String.Format("{0}blog/tag/", PathHelper.RootUrl)
@@ -103,10 +103,10 @@ Namespace UI.Pages
         Private Sub LoadRecentBlogs(ByVal PageIndex As Integer)
             Dim objQuery As New Query()
             Dim sorting As New List(Of SortItem)
-            sorting.Add(New SortItem(SortColumn.ModifyDate, SortDirection.Descending))
+            sorting.Add(New SortItem(SortColumn.Modified, SortDirection.Descending))
             With objQuery
                 .SortItems = sorting
-                .ContentType = ContentType.BlogPost
+                .ContentType = ContentType.Post
                 .PageIndex = PageIndex
                 .PageSize = m_intRecentNB
                 ' The total from the previous request is handed back to the query through its
@@ -148,10 +148,10 @@ Namespace UI.Pages
         Private Sub LoadMostViewed(ByVal PageIndex As Integer)
             Dim objQuery As New Query()
             Dim sorting As New List(Of SortItem)
-            sorting.Add(New SortItem(SortColumn.ViewCountCurrent, SortDirection.Descending))
+            sorting.Add(New SortItem(SortColumn.Popularity, SortDirection.Descending))
             With objQuery
                 .SortItems = sorting
-                .ContentType = ContentType.BlogPost
+                .ContentType = ContentType.Post
                 .PageIndex = PageIndex
                 .PageSize = m_intMostViewed
                 ' This is a rolling 30-day window measured from the server's local clock, so
@@ -187,13 +187,13 @@ Namespace UI.Pages
         Private Sub LoadLatestComments(ByVal PageIndex As Integer)
             Dim objQuery As New Query()
             Dim sorting As New List(Of SortItem)
-            sorting.Add(New SortItem(SortColumn.CreateDate, SortDirection.Descending))
+            sorting.Add(New SortItem(SortColumn.Created, SortDirection.Descending))
             With objQuery
                 .SortItems = sorting
                 .ContentType = ContentType.Comment
                 .PageIndex = PageIndex
                 .PageSize = m_intComments
-                .Space = Space.Content
+                .Space = Space.Blog
                 Int32.TryParse(hdnCommentsCount.Value, .Count)
             End With
 
@@ -222,7 +222,7 @@ Namespace UI.Pages
         End Sub
 
         Private Sub LoadMyBlogs()
-            Dim lst As PagedList(Of Content) = ContentManager.GetForUser(UserManager.CurrentUser.ID, ContentType.Blog, ChangeItemType.Add, 0, 0, 0)
+            Dim lst As PagedList(Of Content) = ContentManager.GetForUser(UserManager.CurrentUser.ID, ContentType.Blog, ChangeItemType.CreatedBy, 0, 0, 0)
             ' The whole "my blogs" block is hidden when the current user owns no blogs.
             If lst.Count = 0 Then
                 divMyBlogs.Visible = False
@@ -250,7 +250,7 @@ Namespace UI.Pages
                 Else
                     img.Src = Web.UI.Managers.ThemeManager.GetUrl("img/blognoperson.gif")
                 End If
-                CType(e.Item.FindControl("litByline"), Literal).Text = PageHelper.GetByline(objContent, ChangeItemType.Add)
+                CType(e.Item.FindControl("litByline"), Literal).Text = PageHelper.GetByline(objContent, ChangeItemType.CreatedBy)
 
                 CType(e.Item.FindControl("litComments"), Literal).Text = String.Format("<a href=""{0}#comments"">Comments ({1})</a>", objContent.Url, objContent.CommentCount)
 
@@ -271,7 +271,7 @@ Namespace UI.Pages
                 Else
                     img.Src = Web.UI.Managers.ThemeManager.GetUrl("img/blognoperson.gif")
                 End If
-                CType(e.Item.FindControl("litByline"), Literal).Text = PageHelper.GetByline(objContent, ChangeItemType.Add)
+                CType(e.Item.FindControl("litByline"), Literal).Text = PageHelper.GetByline(objContent, ChangeItemType.CreatedBy)
 
                 CType(e.Item.FindControl("litComments"), Literal).Text = String.Format("<a href=""{0}#comments"">Comments ({1})</a>", objContent.Url, objContent.CommentCount)
 
@@ -296,7 +296,7 @@ Namespace UI.Pages
                 anchor.InnerHtml = objContent.Body.StripTags.Ellipsis(30)
                 anchor.HRef = objContent.Url
 
-                CType(e.Item.FindControl("litByline"), Literal).Text = PageHelper.GetByline(objContent, ChangeItemType.Add)
+                CType(e.Item.FindControl("litByline"), Literal).Text = PageHelper.GetByline(objContent, ChangeItemType.CreatedBy)
             End If
         End Sub
 

@@ -99,13 +99,13 @@ Namespace UI.Pages
                         For Each acl As AccessControlEntry In CurrentContent.AccessControlList
                             ' Only an exact mask of ListRead Or ReadWrite counts, so an entry
                             ' holding FullControl or extra bits is not listed as a writer.
-                            If acl.UserID IsNot Nothing AndAlso acl.AccessMask = (AccessMask.ListRead Or AccessMask.ReadWrite) Then
+                            If acl.UserID IsNot Nothing AndAlso acl.AccessMask = (AccessMask.Read Or AccessMask.Write) Then
                                 Dim user As User = UserManager.Get((acl.UserID))
                                 If user IsNot Nothing Then writers.Add(String.Format("{0},{1}", user.ID, user.Name))
                             ElseIf acl.UserGroupID IsNot Nothing Then
                                 ' An Everyone entry with the writer mask discards any individual
                                 ' writers found so far and ends the loop.
-                                If acl.UserGroupID = UserManager.Everyone.ID AndAlso acl.AccessMask = (AccessMask.ListRead Or AccessMask.ReadWrite) Then
+                                If acl.UserGroupID = UserManager.Everyone.ID AndAlso acl.AccessMask = (AccessMask.Read Or AccessMask.Write) Then
                                     writers.Clear()
                                     radWriters.SelectedIndex = 0
                                     Exit For
@@ -130,7 +130,7 @@ Namespace UI.Pages
                             Dim group As UserGroup = Nothing
                             ' Only entries whose mask is exactly ListRead count here, so writers
                             ' and owners stay out of the reader list.
-                            If acl.AccessMask = AccessMask.ListRead Then
+                            If acl.AccessMask = AccessMask.Read Then
                                 If acl.UserID IsNot Nothing Then
                                     user = UserManager.Get((acl.UserID))
                                 Else
@@ -168,7 +168,7 @@ Namespace UI.Pages
                             ' The second test matches an Everyone entry whose mask contains the
                             ' ListRead bit, such as a writer entry of ListRead Or ReadWrite. With
                             ' no match the second option is selected.
-                            If ownerUser IsNot Nothing OrElse (CurrentContent.AccessControlList.Count > 0 AndAlso CurrentContent.AccessControlList.Where(Function(x) x.UserGroupID = UserManager.Everyone.ID And (x.AccessMask Or AccessMask.ListRead) = x.AccessMask).Any()) Then
+                            If ownerUser IsNot Nothing OrElse (CurrentContent.AccessControlList.Count > 0 AndAlso CurrentContent.AccessControlList.Where(Function(x) x.UserGroupID = UserManager.Everyone.ID And (x.AccessMask Or AccessMask.Read) = x.AccessMask).Any()) Then
                                 radReaders.SelectedIndex = 0
                             Else
                                 radReaders.SelectedIndex = 1
@@ -408,7 +408,7 @@ Namespace UI.Pages
                 .Summary = txtDescription.Text.Tidy
                 .Body = txtBlogspot.Content
                 .Visible = blnVisible
-                .AllowedChildren = ContentType.Blog Or ContentType.Post Or ContentType.Page
+                .AllowedChildren = ContentType.Blog Or ContentType.Post Or ContentType.Article
                 .Template = lstCustomPages.SelectedValue
 
                 ' Author
@@ -418,14 +418,14 @@ Namespace UI.Pages
                     ' blog is created.
                     If Integer.TryParse(radAuthor.SelectedValue, intAuthorID) Then
                         .CreatedBy = intAuthorID
-                        colAccess.Add(New AccessControlEntry(intAuthorID, Nothing, AccessMask.FullControl))
+                        colAccess.Add(New AccessControlEntry(intAuthorID, Nothing, AccessMask.All))
                     Else
                         DisplayMessage(Resources.incentive.SelectAUserFromSearch)
                         Return
                     End If
                 End If
                 ' The current user always gets FullControl, even when another author was chosen.
-                colAccess.Add(New AccessControlEntry(UserManager.CurrentUser.ID, Nothing, AccessMask.FullControl))
+                colAccess.Add(New AccessControlEntry(UserManager.CurrentUser.ID, Nothing, AccessMask.All))
                 .AccessControlList = ProcessAcl(colAccess)
 
                 SaveConfig(blog)
@@ -469,7 +469,7 @@ Namespace UI.Pages
             If CurrentContent.Parent Is Nothing Then
                 ' The list is rebuilt from scratch: the creator's FullControl plus the current
                 ' writer and reader choices.
-                colAccess.Add(New AccessControlEntry(CurrentContent.CreatedBy, Nothing, AccessMask.FullControl))
+                colAccess.Add(New AccessControlEntry(CurrentContent.CreatedBy, Nothing, AccessMask.All))
                 colAccess = ProcessAcl(colAccess)
                 ContentManager.SetAccessControlList(CurrentContent.ID, colAccess, False, AccessMask.Administer)
                 ' The same list is applied to child blogs and posts.
@@ -506,14 +506,14 @@ Namespace UI.Pages
                             ' Matching is by user ID, the first field of "ID,Name". An owner who
                             ' is also picked as writer keeps FullControl with ReadWrite ORed in.
                             If Integer.Parse(strBlock.Split(","c)(0)) = colACLBlock.UserID Then
-                                colACLBlock.AccessMask = colACLBlock.AccessMask Or AccessMask.ReadWrite
+                                colACLBlock.AccessMask = colACLBlock.AccessMask Or AccessMask.Write
                                 blnFound = True
                             End If
 
                         End If
                     Next
                     If Not blnFound Then
-                        colAccess.Add(New AccessControlEntry(Integer.Parse(strBlock.Split(","c)(0)), Nothing, AccessMask.ListRead Or AccessMask.ReadWrite))
+                        colAccess.Add(New AccessControlEntry(Integer.Parse(strBlock.Split(","c)(0)), Nothing, AccessMask.Read Or AccessMask.Write))
                     End If
                 Next
 
@@ -522,7 +522,7 @@ Namespace UI.Pages
                 For Each colACLBlock As AccessControlEntry In colAccess
                     If colACLBlock.UserGroupID IsNot Nothing Then
                         If UserManager.Everyone.ID = colACLBlock.UserGroupID Then
-                            colACLBlock.AccessMask = colACLBlock.AccessMask Or AccessMask.ReadWrite Or AccessMask.ListRead
+                            colACLBlock.AccessMask = colACLBlock.AccessMask Or AccessMask.Write Or AccessMask.Read
                             blnFound = True
                         End If
                     End If
@@ -530,7 +530,7 @@ Namespace UI.Pages
 
                 ' Everyone as writer gets ListRead Or ReadWrite, the exact mask OnLoad tests for
                 ' to reselect the first writer option.
-                If Not blnFound Then colAccess.Add(New AccessControlEntry(Nothing, UserManager.Everyone.ID, AccessMask.ListRead Or AccessMask.ReadWrite))
+                If Not blnFound Then colAccess.Add(New AccessControlEntry(Nothing, UserManager.Everyone.ID, AccessMask.Read Or AccessMask.Write))
             End If
 
             '' Readers
@@ -541,30 +541,30 @@ Namespace UI.Pages
                 For Each colACLBlock As AccessControlEntry In colAccess
                     If colACLBlock.UserGroupID IsNot Nothing Then
                         If UserManager.Everyone.ID = colACLBlock.UserGroupID Then
-                            colACLBlock.AccessMask = colACLBlock.AccessMask Or AccessMask.ListRead
+                            colACLBlock.AccessMask = colACLBlock.AccessMask Or AccessMask.Read
                             blnFound = True
                         End If
 
                     End If
                 Next
-                If Not blnFound Then colAccess.Add(New AccessControlEntry(Nothing, UserManager.Everyone.ID, AccessMask.ListRead))
+                If Not blnFound Then colAccess.Add(New AccessControlEntry(Nothing, UserManager.Everyone.ID, AccessMask.Read))
 
                 ' Specific Readers
             ElseIf radReaders.SelectedValue = Resources.incentive.ChooseReaders Then
                 For Each strBlock As String In SelectedReaders
                     If strBlock.Split(","c)(2).Equals(AccessType.UserGroup.ToString) Then
-                        colAccess.Add(New AccessControlEntry(Nothing, Integer.Parse(strBlock.Split(","c)(0)), AccessMask.ListRead))
+                        colAccess.Add(New AccessControlEntry(Nothing, Integer.Parse(strBlock.Split(","c)(0)), AccessMask.Read))
                     Else
                         Dim blnFound As Boolean = False
                         For Each colACLBlock As AccessControlEntry In colAccess
                             If colACLBlock.UserID IsNot Nothing Then
                                 If Integer.Parse(strBlock.Split(","c)(0)) = colACLBlock.UserID Then
-                                    colACLBlock.AccessMask = colACLBlock.AccessMask Or AccessMask.ListRead
+                                    colACLBlock.AccessMask = colACLBlock.AccessMask Or AccessMask.Read
                                     blnFound = True
                                 End If
                             End If
                         Next
-                        If Not blnFound Then colAccess.Add(New AccessControlEntry(Integer.Parse(strBlock.Split(","c)(0)), Nothing, AccessMask.ListRead))
+                        If Not blnFound Then colAccess.Add(New AccessControlEntry(Integer.Parse(strBlock.Split(","c)(0)), Nothing, AccessMask.Read))
                     End If
                 Next
             End If

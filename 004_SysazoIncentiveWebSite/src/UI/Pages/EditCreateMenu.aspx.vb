@@ -18,7 +18,7 @@ Namespace UI.Pages
 
       MyBase.OnPreInit(e)
 
-      If Me.CurrentContent.Type <> ContentType.Page Then Throw New Exception("Current content type is not applicable.")
+      If Me.CurrentContent.Type <> ContentType.Article Then Throw New Exception("Current content type is not applicable.")
 
       With CType(Master, MasterPageBase)
         If Me.CurrentContent.Type = ContentType.Blog Then
@@ -30,7 +30,7 @@ Namespace UI.Pages
         .HelpID = "editcreatemenu"
       End With
 
-      CheckPageAccess(AccessMask.ManageTemplates)
+      CheckPageAccess(AccessMask.Administer)
 
     End Sub
 
@@ -55,7 +55,7 @@ Namespace UI.Pages
       If Not Me.Page.IsPostBack Then
 
         ' With no child pages there is nothing to apply to, so the scope choice is hidden.
-        If ContentManager.GetChildren(CurrentContent.ID, ContentType.Page).Count = 0 Then
+        If ContentManager.GetChildren(CurrentContent.ID, ContentType.Article).Count = 0 Then
           ctlApplyOn.Visible = False
         End If
 
@@ -64,8 +64,8 @@ Namespace UI.Pages
         Dim litm As ListItem
 
         litm = New ListItem(Resources.incentive.Article,
-                            ContentType.Page.GetHashCode().ToString)
-        If Not ((curTypes And ContentType.Page) = 0) Then
+                            ContentType.Article.GetHashCode().ToString)
+        If Not ((curTypes And ContentType.Article) = 0) Then
           litm.Selected = True
         End If
         Me.chkTemplate.Items.Add(litm)
@@ -112,11 +112,11 @@ Namespace UI.Pages
           End If
         Else
           Select Case Byte.Parse(litm.Value)
-            Case ContentType.Page
+            Case ContentType.Article
               If litm.Selected Then
-                objTypes = AddItem(objTypes, ContentType.Page)
+                objTypes = AddItem(objTypes, ContentType.Article)
               Else
-                objTypes = RemoveItem(objTypes, ContentType.Page)
+                objTypes = RemoveItem(objTypes, ContentType.Article)
               End If
             Case ContentType.Blog
               If litm.Selected Then

@@ -77,7 +77,7 @@ Partial Public Class EditFeed
         If CurrentContent Is Nothing Then
             CheckPolicy("createfeedpackage")
         Else
-            CheckPageAccess(AccessMask.AddContent)
+            CheckPageAccess(AccessMask.Create)
         End If
     End Sub
 
@@ -108,7 +108,7 @@ Partial Public Class EditFeed
 
             m_blnNewFeed = True
         Else
-            CheckPageAccess(AccessMask.AddContent)
+            CheckPageAccess(AccessMask.Create)
             ValidatePageRequest(ContentType.FeedPackage)
 
             ctlForm.Title = Resources.incentive.EditFeedPackage
@@ -390,8 +390,8 @@ Partial Public Class EditFeed
 
             ' A new package gets an entry for Everyone with FullControl and an entry for the
             ' creator with view, edit, add child and delete.
-            curACL.Add(New AccessControlEntry(Nothing, UserManager.Everyone.ID, AccessMask.FullControl))
-            curACL.Add(New AccessControlEntry(UserManager.CurrentUser.ID, Nothing, AccessMask.View Or AccessMask.Edit Or AccessMask.AddChild Or AccessMask.Delete))
+            curACL.Add(New AccessControlEntry(Nothing, UserManager.Everyone.ID, AccessMask.All))
+            curACL.Add(New AccessControlEntry(UserManager.CurrentUser.ID, Nothing, AccessMask.Read Or AccessMask.Write Or AccessMask.Create Or AccessMask.Delete))
 
             With flPackage
                 .Title = txtTitle.Text

@@ -363,7 +363,7 @@ Public Class EditPage
                 objPage = New Post
                 With objPage
                     .ParentID = CurrentContent.ID
-                    .AllowedChildren = ContentType.Comment Or ContentType.LinkBack
+                    .AllowedChildren = ContentType.Comment Or ContentType.Comment
 
                     .AccessControlList = GetAclForPost(CurrentContent)
                 End With
@@ -553,14 +553,14 @@ Public Class EditPage
             For Each objEntry As AccessControlEntry In objAcl
                 If Not objEntry.UserID Is Nothing Then
                     If objEntry.UserID.Equals(UserManager.CurrentUser.ID) Then
-                        objEntry.AccessMask = AccessMask.Modify
+                        objEntry.AccessMask = AccessMask.Write
                         blnHasAccess = True
                     End If
                 End If
             Next
 
             If blnHasAccess = False Then
-                objAcl.Add(New AccessControlEntry(UserManager.CurrentUser.ID, Nothing, AccessMask.Modify))
+                objAcl.Add(New AccessControlEntry(UserManager.CurrentUser.ID, Nothing, AccessMask.Write))
             End If
         End If
 

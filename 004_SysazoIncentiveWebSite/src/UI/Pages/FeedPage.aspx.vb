@@ -24,7 +24,7 @@ Public Class FeedPage
         MyBase.OnPreInit(e)
 
         Me.ValidatePageRequest()
-        Me.ValidatePageRequest(ContentType.ExternalFeed)
+        Me.ValidatePageRequest(ContentType.FeedPackage)
 
         Dim m As MasterPages.site = Me.Master
         m.BodyCssClass = "feed"
@@ -43,7 +43,7 @@ Public Class FeedPage
         'Load Content
         Me.litTitle.Text = MyBase.CurrentContent.Title
         Me.pSummary.InnerHtml = MyBase.CurrentContent.Summary
-        Me.divByline.Controls.Add(New LiteralControl(PageHelper.GetByline(MyBase.CurrentContent, ChangeItemType.Add)))
+        Me.divByline.Controls.Add(New LiteralControl(PageHelper.GetByline(MyBase.CurrentContent, ChangeItemType.CreatedBy)))
         Me.ctlTags.LoadTags(MyBase.CurrentContent)
 
         'Avoid two increments on postbacks
@@ -77,13 +77,13 @@ Public Class FeedPage
             .Text = Resources.incentive.Edit
         End With
 
-        If ContentManager.HasAccess(AccessMask.Edit, MyBase.CurrentContent.AccessMask) Then
+        If ContentManager.HasAccess(AccessMask.Write, MyBase.CurrentContent.AccessMask) Then
             loEdit.Items.Add(New MenuItem( _
                         Nothing, Resources.incentive.EditFeedPackage, Nothing, "e", _
                         String.Format("{0}pages/editfeed.aspx?id={1}", PathHelper.RootUrl, MyBase.CurrentContent.Slug), Nothing))
         End If
 
-        If ContentManager.HasAccess(AccessMask.Permission, MyBase.CurrentContent.AccessMask) Then
+        If ContentManager.HasAccess(AccessMask.Administer, MyBase.CurrentContent.AccessMask) Then
             loEdit.Items.Add(New MenuItem( _
                         Nothing, Resources.incentive.SetPermissions, Nothing, "p", _
                         String.Format("{0}pages/editpermission.aspx?id={1}", PathHelper.RootUrl, MyBase.CurrentContent.Slug), Nothing))

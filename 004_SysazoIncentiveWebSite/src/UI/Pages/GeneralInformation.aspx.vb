@@ -82,10 +82,10 @@ Partial Public Class GeneralInformationPage
             ' text from view state.
             txtNumberOfArticles.Text = String.Format("Articles: {0}", ContentManager.GetCount(Nothing, Nothing, ContentType.Article))
             txtNumberOfBlogs.Text = String.Format("Blogs: {0}", ContentManager.GetCount(Nothing, Nothing, ContentType.Blog))
-            txtNumberOfPostings.Text = String.Format("Postings: {0}", ContentManager.GetCount(Nothing, Nothing, ContentType.Posting))
+            txtNumberOfPostings.Text = String.Format("Postings: {0}", ContentManager.GetCount(Nothing, Nothing, ContentType.Post))
             txtNumberOfFiles.Text = String.Format("Files: {0}", ContentManager.GetCount(Nothing, Nothing, ContentType.File))
             txtNumberOfComments.Text = String.Format("Comments: {0}", ContentManager.GetCount(Nothing, Nothing, ContentType.Comment))
-            txtNumberOfUserCount.Text = String.Format("Users: {0}", ContentManager.GetCount(Nothing, Nothing, ContentType.User))
+            txtNumberOfUserCount.Text = String.Format("Users: {0}", ContentManager.GetCount(Nothing, Nothing, ContentType.Profile))
         End If
 
     End Sub

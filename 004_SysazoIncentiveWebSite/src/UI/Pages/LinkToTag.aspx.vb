@@ -64,11 +64,11 @@ Namespace UI.Pages
 
       Select Case ctlTarget.SelectedIndex
         Case 0
-          ctrlTagCloud.LoadTags(TagManager.GetTagCloud(m_intID, 50, TagSortOrder.Alphabetical))
+          ctrlTagCloud.LoadTags(TagManager.GetTagCloud(m_intID, 50, TagSortOrder.Name))
         Case 1
-          ctrlTagCloud.LoadTags(TagManager.GetTagCloud(intID, 50, TagSortOrder.Alphabetical, ContentType.Post))
+          ctrlTagCloud.LoadTags(TagManager.GetTagCloud(intID, 50, TagSortOrder.Name, ContentType.Post))
         Case 2
-          ctrlTagCloud.LoadTags(TagManager.GetTagCloud(intID, 50, TagSortOrder.Alphabetical, ContentType.Discussion))
+          ctrlTagCloud.LoadTags(TagManager.GetTagCloud(intID, 50, TagSortOrder.Name, ContentType.Comment))
       End Select
     End Sub
 

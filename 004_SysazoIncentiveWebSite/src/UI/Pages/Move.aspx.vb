@@ -58,21 +58,21 @@ Namespace UI.Pages
             MyBase.OnPreInit(e)
 
             ' Edit access is checked before anything else on this page.
-            CheckPageAccess(AccessMask.Edit)
+            CheckPageAccess(AccessMask.Write)
 
             Dim intUserID As Integer = UserManager.CurrentUser.ID
 
             ' An ID of -1 is rejected, and so is content that is neither a page nor a blog. A blog
             ' with no parent is rejected too. Only this content can be relocated.
             If intUserID.Equals(-1) OrElse _
-            ((CurrentContent.Type <> Model.ContentType.Page AndAlso CurrentContent.Type <> Model.ContentType.Blog) OrElse _
+            ((CurrentContent.Type <> Model.ContentType.Article AndAlso CurrentContent.Type <> Model.ContentType.Blog) OrElse _
             (CurrentContent.Type = Model.ContentType.Blog AndAlso CurrentContent.Parent Is Nothing)) Then
                 Throw New Exception("You do not have access to this page.")
             End If
 
             'Select correct tab in main menu and set css
             Dim objMaster As MasterPages.site = Me.Master
-            If CurrentContent.Type = Model.ContentType.Page Then
+            If CurrentContent.Type = Model.ContentType.Article Then
                 objMaster.SelectedMenu = "wiki"
             Else
                 objMaster.SelectedMenu = "blog"
@@ -133,7 +133,7 @@ Namespace UI.Pages
                 If copiedPage IsNot Nothing Then
                     ' Both copy and move need Add access on the destination, because the item
                     ' becomes its child.
-                    If Not ContentManager.HasAccess(copiedPage.ID, AccessMask.Add) Then
+                    If Not ContentManager.HasAccess(copiedPage.ID, AccessMask.Create) Then
                         Me.DisplayMessage(Resources.incentive.NoCreateAccessForSubPages)
                         Exit Sub
                     End If
@@ -207,7 +207,7 @@ Namespace UI.Pages
             With objQuery
                 .Text = strFilter
                 ' Only pages are searched, so a blog can never be chosen as a destination.
-                .ContentType = Model.ContentType.Page
+                .ContentType = Model.ContentType.Article
                 .PageIndex = intPageIndex
                 .PageSize = m_intPageSize
                 ' Count is a property passed ByRef, so VB writes the parsed value back to it. When

@@ -86,7 +86,7 @@ Partial Public Class RecycleBinPage
         End With
 
 
-        objSortItems.Add(New SortItem(SortColumn.Modified, SortDirection.Desc))
+        objSortItems.Add(New SortItem(SortColumn.Modified, SortDirection.Descending))
 
         objQuery.SortItems = objSortItems
 

@@ -214,13 +214,13 @@ Namespace UI.Pages
                 Case "", Nothing
                     enmContentType = Model.ContentType.All
                 Case "wiki"
-                    enmContentType = Model.ContentType.Wiki
+                    enmContentType = Model.ContentType.Article
                 Case "blog"
                     enmContentType = Model.ContentType.Blog
                 Case "feed"
-                    enmContentType = Model.ContentType.Feed
+                    enmContentType = Model.ContentType.FeedPackage
                 Case "user"
-                    enmContentType = Model.ContentType.User
+                    enmContentType = Model.ContentType.Profile
             End Select
 
             With ctrlTag
@@ -230,25 +230,25 @@ Namespace UI.Pages
                 End If
 
                 If Not objParentContent Is Nothing Then
-                    If objParentContent.Type = Model.ContentType.Feed Then
-                        .LoadTags(TagManager.GetTagCloud(Nothing, m_intTags, TagSortOrder.CountFrequency, Model.ContentType.Feed))
+                    If objParentContent.Type = Model.ContentType.FeedPackage Then
+                        .LoadTags(TagManager.GetTagCloud(Nothing, m_intTags, TagSortOrder.Popularity, Model.ContentType.FeedPackage))
                         lblTagTitle.InnerHtml = Resources.incentive.TagsForFeedPackage
 
                     Else
                         .Slug = objParentContent.Slug
 
-                        .LoadTags(TagManager.GetTagCloud(objParentContent.ID, m_intTags, TagSortOrder.CountFrequency, enmContentType))
+                        .LoadTags(TagManager.GetTagCloud(objParentContent.ID, m_intTags, TagSortOrder.Popularity, enmContentType))
                         Select Case objParentContent.Type
-                            Case Model.ContentType.Wiki
+                            Case Model.ContentType.Article
                                 lblTagTitle.InnerHtml = String.Format(Resources.incentive.TagsForWiki, objParentContent.Title)
-                            Case Model.ContentType.BlogPost
+                            Case Model.ContentType.Post
                                 lblTagTitle.InnerHtml = String.Format(Resources.incentive.TagsForBlog, objParentContent.Title)
                         End Select
                     End If
 
                 Else
                     lblTagTitle.InnerHtml = Resources.incentive.SearchResultTags
-                    .LoadTags(TagManager.GetTagCloud(Nothing, m_intTags, TagSortOrder.CountFrequency, enmContentType))
+                    .LoadTags(TagManager.GetTagCloud(Nothing, m_intTags, TagSortOrder.Popularity, enmContentType))
                 End If
             End With
             lblTagTitle.Visible = True
@@ -304,7 +304,7 @@ Namespace UI.Pages
                 swSearchUserContentRunTime.Start()
 
                 'Execute the search
-                objPages = ContentManager.GetForUser(intUserID, enmContentType, ChangeItemType.None, intPageIndex, m_intPageSize, intPageCount)
+                objPages = ContentManager.GetForUser(intUserID, enmContentType, ChangeItemType.ModifiedBy, intPageIndex, m_intPageSize, intPageCount)
 
                 'Calculate elapsed run time and convert to seconds
                 swSearchUserContentRunTime.Stop()
@@ -573,7 +573,7 @@ Namespace UI.Pages
                 'If it is a comment than instead of the title the first part of the body will be displayed as title
                 If objContent.Type = Model.ContentType.Comment Then
                     strTitle = objContent.Body.Ellipsis(m_intTags)
-                ElseIf objContent.Type = Model.ContentType.BlogPost OrElse objContent.Type = Model.ContentType.Feed Then
+                ElseIf objContent.Type = Model.ContentType.Post OrElse objContent.Type = Model.ContentType.FeedPackage Then
                     If Not String.IsNullOrEmpty(objContent.Summary) Then strBody = objContent.Summary
                 End If
 

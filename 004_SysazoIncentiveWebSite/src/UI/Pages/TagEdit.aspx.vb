@@ -24,10 +24,10 @@ Namespace UI.Pages
         Protected Overrides Sub OnPreInit(ByVal e As EventArgs)
             MyBase.OnPreInit(e)
 
-            CheckPageAccess(AccessMask.Edit)
+            CheckPageAccess(AccessMask.Write)
 
             Dim m As site = CType(Me.Master, site)
-            If CurrentContent.Type = ContentType.NewsArticle Then
+            If CurrentContent.Type = ContentType.Article Then
                 m.SelectedMenu = "wiki"
             Else
                 m.SelectedMenu = "blog"
@@ -58,14 +58,14 @@ Namespace UI.Pages
             If cntTop Is Nothing Then Return
 
             Dim strSpace As String
-            If cntTop.Type = ContentType.BlogPost Then
+            If cntTop.Type = ContentType.Post Then
                 strSpace = "blog"
             Else
                 strSpace = "space"
             End If
 
             ' Takes at most 100 tags of the top article, sorted alphabetically.
-            Dim lstTags As IList(Of Tag) = TagManager.GetTagCloud(cntTop.ID, 100, TagSortOrder.AlphaAsc)
+            Dim lstTags As IList(Of Tag) = TagManager.GetTagCloud(cntTop.ID, 100, TagSortOrder.Name)
             If lstTags.Count > 0 Then
                 repTags.DataSource = lstTags
                 repTags.DataBind()

@@ -283,7 +283,7 @@ Namespace UI.Pages
             Next
 
             ''Check for an edit.
-            If ContentManager.HasAccess(AccessMask.Customize, Me.CurrentContent.AccessMask) Then
+            If ContentManager.HasAccess(AccessMask.Write, Me.CurrentContent.AccessMask) Then
                 mnParent.Items.Add(New MenuItem(Nothing, Resources.incentive.CustomizeCreateMenuItem, Resources.incentive.CustomizeCreateMenuItemDescription, "", String.Format("{0}pages/editcreatemenu.aspx?id={1}", PathHelper.RootUrl, CurrentContent.Slug), Nothing))
             End If
 
@@ -320,7 +320,7 @@ Namespace UI.Pages
             End If
 
             ''Set the permissions of this page. Requires customize rights.
-            If ContentManager.HasAccess(AccessMask.Customize, Me.CurrentContent.AccessMask) Then
+            If ContentManager.HasAccess(AccessMask.Write, Me.CurrentContent.AccessMask) Then
                 mnParent.Items.Add(New MenuItem(Nothing, Resources.incentive.SetPermissions, Nothing, "p",
                                                     String.Format("{0}pages/editpermission.aspx?id={1}",
                                                                   PathHelper.RootUrl,

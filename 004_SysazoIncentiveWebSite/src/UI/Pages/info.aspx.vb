@@ -31,7 +31,7 @@ Partial Public Class InfoPage
         ' Master must be a MasterPageBase, or the cast throws. Any content type other than Page is
         ' styled as blog.
         With CType(Master, MasterPageBase)
-            If CurrentContent.Type = ContentType.Page Then
+            If CurrentContent.Type = ContentType.Article Then
                 .SelectedMenu = "wiki"
                 .BodyCssClass = "settings wiki"
             Else
@@ -61,8 +61,8 @@ Partial Public Class InfoPage
                 ShowPublish()
             End If
             txtUniqueName.Text = CurrentContent.Slug
-            chkAllowComments.Checked = ((CurrentContent.AllowedChildren.Value And ContentType.Discussion) = ContentType.Discussion)
-            chkAllowFiles.Checked = ((CurrentContent.AllowedChildren.Value And ContentType.Attachment) = ContentType.Attachment)
+            chkAllowComments.Checked = ((CurrentContent.AllowedChildren.Value And ContentType.Comment) = ContentType.Comment)
+            chkAllowFiles.Checked = ((CurrentContent.AllowedChildren.Value And ContentType.File) = ContentType.File)
             chkVisible.Checked = CurrentContent.Visible
             ' A missing or empty attribute counts as checked, so these options are on by default.
             chkShowSubPages.Checked = IIf(String.IsNullOrEmpty(CurrentContent.Attributes("incentive.showsubpages")) OrElse CurrentContent.Attributes("incentive.showsubpages") = "1", True, False)
@@ -233,20 +233,20 @@ Partial Public Class InfoPage
 
         With objContent
             If chkAllowComments.Checked Then
-                .AllowedChildren = .AllowedChildren Or ContentType.Discussion
+                .AllowedChildren = .AllowedChildren Or ContentType.Comment
             Else
                 ' Xor would set the bit if it were clear, so it is applied only after confirming
                 ' the bit is set.
-                If (.AllowedChildren And CType(ContentType.Discussion, Byte)) = ContentType.Discussion Then
-                    .AllowedChildren = .AllowedChildren Xor ContentType.Discussion
+                If (.AllowedChildren And CType(ContentType.Comment, Byte)) = ContentType.Comment Then
+                    .AllowedChildren = .AllowedChildren Xor ContentType.Comment
                 End If
             End If
 
             If chkAllowFiles.Checked Then
-                .AllowedChildren = .AllowedChildren Or ContentType.Attachment
+                .AllowedChildren = .AllowedChildren Or ContentType.File
             Else
-                If (.AllowedChildren And CType(ContentType.Attachment, Byte)) = ContentType.Attachment Then
-                    .AllowedChildren = .AllowedChildren Xor ContentType.Attachment
+                If (.AllowedChildren And CType(ContentType.File, Byte)) = ContentType.File Then
+                    .AllowedChildren = .AllowedChildren Xor ContentType.File
                 End If
             End If
 

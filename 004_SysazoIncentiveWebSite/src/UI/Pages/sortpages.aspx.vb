@@ -21,7 +21,7 @@ Namespace UI.Pages
 			MyBase.OnPreInit(e)
 
             ' Modify access on the current page is required before anything else is set up.
-            Me.CheckPageAccess(AccessMask.Modify)
+            Me.CheckPageAccess(AccessMask.Write)
 
             With DirectCast(Me.Master, MasterPages.site)
                 .SelectedMenu = "wiki"
@@ -40,7 +40,7 @@ Namespace UI.Pages
 
 				btnSave.ShortcutScript = String.Format("Form_OnSubmit();javascript: {0}", Page.ClientScript.GetPostBackEventReference(btnSave, Nothing))
 
-				Dim subPages As IList(Of Model.Content) = ContentManager.GetChildren(Me.CurrentContent.ID, Model.ContentType.Page)
+				Dim subPages As IList(Of Model.Content) = ContentManager.GetChildren(Me.CurrentContent.ID, Model.ContentType.Article)
 
 				For Each p In subPages
 					lstSort.Items.Add(New ListItem(p.Title, p.ID.ToString()))
@@ -67,7 +67,7 @@ Namespace UI.Pages
 				c = ContentManager.Get(Integer.Parse(strID))
 
 				If c IsNot Nothing Then
-                    If Not ContentManager.HasAccess(c.ID, AccessMask.Modify) Then
+                    If Not ContentManager.HasAccess(c.ID, AccessMask.Write) Then
                         s.AppendFormat("{0}\n", c.Title)
                     End If
 

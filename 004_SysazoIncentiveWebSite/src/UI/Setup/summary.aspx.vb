@@ -54,7 +54,7 @@ Partial Public Class _summary
 
             ' Shows the first administrator after sorting by join date, descending; with no
             ' administrator, no name line is added.
-            adminUser = Logic.UserManager.GetUsers(0, 0, count, Model.SortUserColumn.Join, Model.SortDirection.Descending).FirstOrDefault(Function(x As Model.User) x.IsAdmin)
+            adminUser = Logic.UserManager.GetUsers(0, 0, count, Model.SortUserColumn.Created, Model.SortDirection.Descending).FirstOrDefault(Function(x As Model.User) x.IsAdmin)
 
             If (adminUser IsNot Nothing) Then
                 summary.InnerHtml &= Resources.incentive.AdminUsername & ": " & adminUser.Username
