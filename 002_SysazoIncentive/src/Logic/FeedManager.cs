@@ -304,6 +304,15 @@ namespace Sysazo.Incentive.Logic
         }
 
         /// <summary>
+        /// Retrieves all feeds in the package (no paging, no count query).
+        /// </summary>
+        public static PagedList<Feed> GetByPackage(int contentID)
+        {
+            int totalItemCount = -1;
+            return FeedAccess.GetByPackage(contentID, 0, 0, ref totalItemCount);
+        }
+
+        /// <summary>
         /// Retrieves the filter text.
         /// </summary>
         /// <param name="contentID"></param>
