@@ -184,13 +184,13 @@ namespace Telerik.Web.UI
                 return;
             int index;
             int.TryParse(parts[1], out index);
+            if (parts[2] == "true")
+                Closed = true;
             var zone = parts[0].Length == 0 ? null : FindZone(Page, parts[0]);
             if (zone != null)
                 Dock(zone, index);
             else
                 OnDockPositionChanged(EventArgs.Empty);
-            if (parts[2] == "true")
-                Closed = true;
         }
 
         private static RadDockZone FindZone(Control parent, string clientID)
