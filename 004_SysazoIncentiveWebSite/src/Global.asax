@@ -1,0 +1,1 @@
+<%@ Application Language="C#" Inherits="Sysazo.Incentive.Web.Site.Global_asax" %>
