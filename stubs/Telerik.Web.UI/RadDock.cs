@@ -240,6 +240,8 @@ namespace Telerik.Web.UI
                 writer.RenderEndTag();
             }
             writer.RenderEndTag();
+            // The client component posts the dock back with DockPositionChanged.
+            Page.ClientScript.RegisterForEventValidation(UniqueID, "DockPositionChanged");
             writer.AddAttribute(HtmlTextWriterAttribute.Type, "hidden");
             writer.AddAttribute(HtmlTextWriterAttribute.Id, ClientID + "_ClientState");
             writer.AddAttribute(HtmlTextWriterAttribute.Name, ClientID + "_ClientState");

@@ -1,5 +1,7 @@
 // Stand-in for Telerik's RadEditor (Telerik.Web.UI control suite; not served by any registry):
-// the editable area is a textarea of HTML; Content is what was set or posted. Posted content passes
+// the editable area is a textarea of HTML; Content is what was set or posted. The textarea itself is
+// not posted: on submit its text goes URI-encoded into a hidden field (so no request validation trips
+// on the HTML), and the server decodes it. Posted content passes
 // the enabled filters (RemoveScripts drops script elements) and the Word clean-up of
 // StripFormattingOptions; the RadEditorStatistics module shows the word and character count.
 using System;
@@ -101,6 +103,7 @@ namespace Telerik.Web.UI
             var posted = postCollection[postDataKey];
             if (posted == null)
                 return false;
+            posted = Uri.UnescapeDataString(posted);
             if ((ContentFilters & EditorFilters.RemoveScripts) != 0)
                 posted = _script.Replace(posted, string.Empty);
             if ((StripFormattingOptions & EditorStripFormattingOptions.MSWordRemoveAll) != 0)
@@ -117,6 +120,13 @@ namespace Telerik.Web.UI
                 TextChanged(this, EventArgs.Empty);
         }
 
+        protected override void OnPreRender(EventArgs e)
+        {
+            base.OnPreRender(e);
+            ScriptManager.RegisterOnSubmitStatement(this, typeof(RadEditor), ClientID, string.Format(
+                "var t = document.getElementById('{0}_Content'), v = document.getElementById('{0}_Value'); if (t && v) v.value = encodeURIComponent(t.value);", ClientID));
+        }
+
         protected override void AddAttributesToRender(HtmlTextWriter writer)
         {
             // The skin's class is rendered besides the control's own, which stays as set.
@@ -128,7 +138,13 @@ namespace Telerik.Web.UI
 
         protected override void RenderContents(HtmlTextWriter writer)
         {
+            writer.AddAttribute(HtmlTextWriterAttribute.Type, "hidden");
             writer.AddAttribute(HtmlTextWriterAttribute.Name, UniqueID);
+            writer.AddAttribute(HtmlTextWriterAttribute.Id, ClientID + "_Value");
+            writer.AddAttribute(HtmlTextWriterAttribute.Value, Uri.EscapeDataString(Content));
+            writer.RenderBeginTag(HtmlTextWriterTag.Input);
+            writer.RenderEndTag();
+
             writer.AddAttribute(HtmlTextWriterAttribute.Id, ClientID + "_Content");
             writer.AddAttribute(HtmlTextWriterAttribute.Rows, "15");
             writer.AddStyleAttribute(HtmlTextWriterStyle.Width, "100%");
