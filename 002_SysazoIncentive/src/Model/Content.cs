@@ -1,6 +1,11 @@
 using System;
 using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Xml.Linq;
 using Sysazo.Incentive.Collections;
+using Sysazo.Incentive.Configuration;
+using Sysazo.Incentive.Logic;
 
 namespace Sysazo.Incentive.Model
 {
@@ -86,6 +91,107 @@ namespace Sysazo.Incentive.Model
         /// The access list to store with the content on insert; null keeps what is inherited.
         /// </summary>
         public IList<AccessControlEntry> AccessControlList { get; set; }
+
+        /// <summary>
+        /// Visible when Visible is set and UTC now lies inside the optional From/To window.
+        /// </summary>
+        public Visibility VisibilityState
+        {
+            get
+            {
+                DateTime now = DateTime.UtcNow;
+                return Visible && (VisibleFrom == null || VisibleFrom <= now) && (VisibleTo == null || VisibleTo >= now)
+                    ? Visibility.Visible : Visibility.Hidden;
+            }
+        }
+
+        /// <summary>
+        /// The body as an element named body (added around the body when it has none).
+        /// </summary>
+        public XElement BodyXml
+        {
+            get
+            {
+                string body = Body ?? string.Empty;
+                return XElement.Parse(body.TrimStart().StartsWith("<body") ? body : "<body>" + body + "</body>");
+            }
+        }
+
+        /// <summary>
+        /// The friendly address below the site root, e.g. "~/wiki/start".
+        /// </summary>
+        public virtual string RelativeUrl
+        {
+            get { return "~/" + UrlPrefix + "/" + Slug; }
+        }
+
+        /// <summary>
+        /// The address from the server root, e.g. "/wiki/start".
+        /// </summary>
+        public string Url
+        {
+            get { return IncentiveConfiguration.Current.ApplicationPath + RelativeUrl.Substring(2); }
+        }
+
+        /// <summary>
+        /// The full address, e.g. "http://host/wiki/start".
+        /// </summary>
+        public string AbsoluteUrl
+        {
+            get { return IncentiveConfiguration.Current.RootUrl + RelativeUrl.Substring(2); }
+        }
+
+        /// <summary>
+        /// The first folder of the friendly address of this type.
+        /// </summary>
+        protected virtual string UrlPrefix
+        {
+            get { return "wiki"; }
+        }
+
+        /// <summary>
+        /// The parent content, or null at the top or when the user may not read it.
+        /// </summary>
+        public Content Parent
+        {
+            get { return ParentID.HasValue ? ContentManager.Get(ParentID.Value) : null; }
+        }
+
+        /// <summary>
+        /// The ancestors, the top one first.
+        /// </summary>
+        public IList<Content> Parents
+        {
+            get { return ContentManager.GetParents(ID); }
+        }
+
+        /// <summary>
+        /// The kept revisions of the content.
+        /// </summary>
+        public IList<Revision> Revisions
+        {
+            get
+            {
+                int count;
+                return ContentManager.GetRevisions(ID, 0, 0, out count);
+            }
+        }
+
+        /// <summary>
+        /// The number of files directly below the content.
+        /// </summary>
+        public int FileCount
+        {
+            get { return ContentManager.GetCount(ID, null, ContentType.File); }
+        }
+
+        /// <summary>
+        /// The first file below the content whose attribute of that name is "1".
+        /// </summary>
+        protected File GetMarkedFile(string attribute)
+        {
+            return ContentManager.GetChildren(ID, ContentType.File).OfType<File>().FirstOrDefault(f => f.Attributes[attribute] == "1");
+        }
     }
 
     [Serializable]
@@ -98,18 +204,40 @@ namespace Sysazo.Incentive.Model
     public class Blog : Content
     {
         public override ContentType Type { get { return ContentType.Blog; } }
+        protected override string UrlPrefix { get { return "blog"; } }
+
+        /// <summary>
+        /// The blog's picture: its file marked with the attribute avatar = 1.
+        /// </summary>
+        public File Avatar
+        {
+            get { return GetMarkedFile("avatar"); }
+        }
     }
 
     [Serializable]
     public class Post : Content
     {
         public override ContentType Type { get { return ContentType.Post; } }
+        protected override string UrlPrefix { get { return "post"; } }
     }
 
     [Serializable]
     public class Comment : Content
     {
         public override ContentType Type { get { return ContentType.Comment; } }
+
+        /// <summary>
+        /// The address of the comment on its parent's page ("~/post/x#12").
+        /// </summary>
+        public override string RelativeUrl
+        {
+            get
+            {
+                Content parent = Parent;
+                return (parent == null ? "~/" : parent.RelativeUrl) + "#" + ID;
+            }
+        }
         public string ExternalName { get; set; }
         public string ExternalEmail { get; set; }
         public string ExternalUrl { get; set; }
@@ -119,20 +247,164 @@ namespace Sysazo.Incentive.Model
     public class File : Content
     {
         public override ContentType Type { get { return ContentType.File; } }
+        protected override string UrlPrefix { get { return "file"; } }
         public string MimeType { get; set; }
         public int? Size { get; set; }
+
+        /// <summary>
+        /// Where a new upload waits (a temporary file) until Insert or Update stores it at FullPath.
+        /// </summary>
+        public string UploadedPath { get; set; }
+
+        /// <summary>
+        /// The extension of the file name (Title), e.g. ".png".
+        /// </summary>
+        public string Extension
+        {
+            get { return Path.GetExtension(Title ?? string.Empty); }
+        }
+
+        /// <summary>
+        /// The folder of the stored files (files/@path of the configuration, below the site).
+        /// </summary>
+        internal static string Directory
+        {
+            get
+            {
+                string path = IncentiveConfiguration.Current.Files.Path.Replace('\\', Path.DirectorySeparatorChar);
+                return Path.Combine(System.Web.HttpRuntime.AppDomainAppPath ?? AppDomain.CurrentDomain.BaseDirectory, path);
+            }
+        }
+
+        /// <summary>
+        /// The folder of the thumbnails, below Directory. A thumbnail is named by the file's ID
+        /// and its size: "12-200" (fits in 200 x 200), "12-200x0" (200 wide), "12-60x80-top"
+        /// (cropped to 60 x 80).
+        /// </summary>
+        internal static string ThumbDirectory
+        {
+            get { return Path.Combine(Directory, "thumbs"); }
+        }
+
+        /// <summary>
+        /// The stored file: its ID in Directory.
+        /// </summary>
+        public string FullPath
+        {
+            get { return Path.Combine(Directory, ID.ToString()); }
+        }
+
+        /// <summary>
+        /// Where the file of an earlier revision is kept: FullPath + "-rev" + the version.
+        /// </summary>
+        public string GetVersionPath(Revision revision)
+        {
+            return FullPath + "-rev" + revision.Version;
+        }
+
+        /// <summary>
+        /// A thumbnail that fits in size x size; made on first use.
+        /// </summary>
+        public string GetThumbPath(int size)
+        {
+            string path = Path.Combine(ThumbDirectory, ID + "-" + size);
+            if (!System.IO.File.Exists(path))
+                DrawThumbnail(path, size, size, false, Alignment.Center);
+            return path;
+        }
+
+        /// <summary>
+        /// A thumbnail of that width and height; 0 for one of them keeps the proportions.
+        /// </summary>
+        public string GetThumbPath(int width, int height)
+        {
+            string path = Path.Combine(ThumbDirectory, ID + "-" + width + "x" + height);
+            if (!System.IO.File.Exists(path))
+                DrawThumbnail(path, width, height, false, Alignment.Center);
+            return path;
+        }
+
+        /// <summary>
+        /// A thumbnail of exactly width x height, cut from the scaled picture at the alignment.
+        /// </summary>
+        public string GetThumbPath(int width, int height, Alignment alignment)
+        {
+            string path = Path.Combine(ThumbDirectory, ID + "-" + width + "x" + height + "-" + alignment.ToString().ToLowerInvariant());
+            if (!System.IO.File.Exists(path))
+                DrawThumbnail(path, width, height, true, alignment);
+            return path;
+        }
+
+        /// <summary>
+        /// The address of a thumbnail of that width and height ("~/file/slug-200x0?type=thumb").
+        /// </summary>
+        public string GetThumbUrl(int width, int height)
+        {
+            return RelativeUrl + "-" + width + "x" + height + "?type=thumb";
+        }
+
+        /// <summary>
+        /// The address of a thumbnail that fits in size x size ("~/file/slug-200?type=thumb").
+        /// </summary>
+        public string GetThumbUrl(int size)
+        {
+            return RelativeUrl + "-" + size + "?type=thumb";
+        }
+
+        private void DrawThumbnail(string path, int width, int height, bool crop, Alignment alignment)
+        {
+            using (System.Drawing.Image image = System.Drawing.Image.FromFile(FullPath))
+            {
+                double scaleX = width > 0 ? (double)width / image.Width : 0;
+                double scaleY = height > 0 ? (double)height / image.Height : 0;
+                // Fit: the smaller scale of the given sides; crop: the larger, then cut.
+                double scale = crop ? Math.Max(scaleX, scaleY)
+                    : (scaleX == 0 ? scaleY : scaleY == 0 ? scaleX : Math.Min(scaleX, scaleY));
+                int drawWidth = Math.Max(1, (int)Math.Round(image.Width * scale));
+                int drawHeight = Math.Max(1, (int)Math.Round(image.Height * scale));
+                int targetWidth = crop ? width : drawWidth;
+                int targetHeight = crop ? height : drawHeight;
+
+                int x = (targetWidth - drawWidth) / 2, y = (targetHeight - drawHeight) / 2;
+                if (alignment == Alignment.Left) x = 0;
+                if (alignment == Alignment.Right) x = targetWidth - drawWidth;
+                if (alignment == Alignment.Top) y = 0;
+                if (alignment == Alignment.Bottom) y = targetHeight - drawHeight;
+
+                using (System.Drawing.Bitmap thumb = new System.Drawing.Bitmap(targetWidth, targetHeight))
+                {
+                    using (System.Drawing.Graphics g = System.Drawing.Graphics.FromImage(thumb))
+                    {
+                        g.InterpolationMode = System.Drawing.Drawing2D.InterpolationMode.HighQualityBicubic;
+                        g.DrawImage(image, x, y, drawWidth, drawHeight);
+                    }
+                    System.IO.Directory.CreateDirectory(ThumbDirectory);
+                    thumb.Save(path, image.RawFormat);
+                }
+            }
+        }
     }
 
     [Serializable]
     public class Profile : Content
     {
         public override ContentType Type { get { return ContentType.Profile; } }
+        protected override string UrlPrefix { get { return "user"; } }
+
+        /// <summary>
+        /// The user's picture: the profile's file marked with the attribute profileimage = 1.
+        /// </summary>
+        public File ProfileImage
+        {
+            get { return GetMarkedFile("profileimage"); }
+        }
     }
 
     [Serializable]
     public class FeedPackage : Content
     {
         public override ContentType Type { get { return ContentType.FeedPackage; } }
+        protected override string UrlPrefix { get { return "feed"; } }
         public bool IsShared { get; set; }
 
         /// <summary>

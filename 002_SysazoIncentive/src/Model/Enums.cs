@@ -133,4 +133,25 @@ namespace Sysazo.Incentive.Model
         None = 0,
         TrimPrefixAll = 1
     }
+
+    /// <summary>
+    /// Whether content is shown now (see Content.VisibilityState).
+    /// </summary>
+    public enum Visibility
+    {
+        Hidden,
+        Visible
+    }
+
+    /// <summary>
+    /// Which part of a picture a cropped thumbnail keeps.
+    /// </summary>
+    public enum Alignment
+    {
+        Center,
+        Top,
+        Bottom,
+        Left,
+        Right
+    }
 }

@@ -57,6 +57,11 @@ namespace Sysazo.Incentive.Model
         public string Status { get; set; }
         public DateTime StatusModified { get; set; }
 
+        /// <summary>
+        /// The user's offset from UTC in hours, for showing dates.
+        /// </summary>
+        public short Timezone { get; set; }
+
         public string Password
         {
             get { return password; }

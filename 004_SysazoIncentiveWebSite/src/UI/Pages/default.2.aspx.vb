@@ -68,7 +68,7 @@ Namespace UI.Pages
 
             With DirectCast(Master, MasterPages.site)
                 .SelectedMenu = "wiki"
-                If CurrentContent.VisibilityState.Equals(Visibility.Published) Then
+                If CurrentContent.VisibilityState.Equals(Visibility.Visible) Then
                     .BodyCssClass = "wiki"
                 Else
                     .BodyCssClass = "wikihidden"
