@@ -92,6 +92,36 @@ Public Class JobQueueManager
         WriteInfo("All jobs stopped. Exiting.", False)
     End Sub
 
+    ''' <summary>
+    ''' Runs each job whose interval (in minutes) has passed since its last run, every job in console
+    ''' mode; a job whose thread is still running is left alone.
+    ''' </summary>
+    Public Sub ProcessJob()
+        If m_objJobList Is Nothing Then Return
+
+        For Each objItem As JobItem In m_objJobList
+            If (CommandLine OrElse Now >= objItem.LastRun.AddMinutes(objItem.Interval)) _
+               AndAlso (objItem.RunningThread Is Nothing OrElse Not objItem.RunningThread.IsAlive) Then
+                Dim objJob As JobItem = objItem
+                If objItem.Async Then
+                    objItem.RunningThread = New Thread(Sub() RunJob(objJob))
+                    objItem.RunningThread.Start()
+                Else
+                    RunJob(objItem)
+                End If
+                objItem.LastRun = Now
+            End If
+        Next
+    End Sub
+
+    Private Sub RunJob(ByVal objItem As JobItem)
+        Try
+            objItem.Instance.Execute()
+        Catch ex As Exception
+            WriteInfo("Job " & objItem.Name & " failed. Will continue to process other jobs.", ex, True, EventLogEntryType.Error)
+        End Try
+    End Sub
+
     Private Sub WriteInfo(ByVal strMessage As String, ByVal blnToEventLog As Boolean)
         WriteInfo(strMessage, Nothing, blnToEventLog, EventLogEntryType.Information)
     End Sub
