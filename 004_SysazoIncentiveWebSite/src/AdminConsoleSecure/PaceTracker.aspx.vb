@@ -1,7 +1,7 @@
 Imports Sysazo.Incentive
 Namespace AdminConsoleSecure
 Partial Public Class PaceTracker
-    Inherits Web.PageBase
+    Inherits UI.PageBase
 #Region " Web Form Designer Generated Code "
 
     'This call is required by the Web Form Designer. 

@@ -1,6 +1,6 @@
 Namespace BusinessSecure
 Partial Public Class Coupons
-    Inherits Web.PageBase
+    Inherits UI.PageBase
 
 #Region " Web Form Designer Generated Code "
 

@@ -1,7 +1,7 @@
 Imports Sysazo.Incentive
 Namespace BusinessSecure
 Partial Public Class ProductsCouponsLink
-    Inherits Web.PageBase
+    Inherits UI.PageBase
 
 #Region " Web Form Designer Generated Code "
 

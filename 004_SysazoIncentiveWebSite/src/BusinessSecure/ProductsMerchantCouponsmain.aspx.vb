@@ -1,6 +1,6 @@
 Imports Sysazo.Incentive
 Namespace BusinessSecure
 Partial Public Class ProductsMerchantCouponsmain
-    Inherits Web.PageBase
+    Inherits UI.PageBase
 End Class
 End Namespace

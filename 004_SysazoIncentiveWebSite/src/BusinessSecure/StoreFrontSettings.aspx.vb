@@ -1,6 +1,6 @@
 Namespace BusinessSecure
 Partial Public Class StoreFrontSettings
-    Inherits Web.PageBase
+    Inherits UI.PageBase
 
 #Region " Web Form Designer Generated Code "
 

@@ -1,6 +1,6 @@
 Namespace ConsumerSecure
 Partial Public Class Cart
-    Inherits Web.PageBase
+    Inherits UI.PageBase
 
 #Region " Web Form Designer Generated Code "
 

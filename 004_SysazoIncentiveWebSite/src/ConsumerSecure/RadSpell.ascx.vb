@@ -1,5 +1,5 @@
 Namespace ConsumerSecure
 Partial Public Class RadSpell
-    Inherits Incentive.Web.UserControlBase
+    Inherits UI.Controls.UserControlBase
 End Class
 End Namespace

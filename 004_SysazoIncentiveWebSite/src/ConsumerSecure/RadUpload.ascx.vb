@@ -1,5 +1,5 @@
 Namespace ConsumerSecure
 Partial Public Class RadUpload
-    Inherits Incentive.Web.UserControlBase
+    Inherits UI.Controls.UserControlBase
 End Class
 End Namespace

@@ -1,7 +1,7 @@
 Imports Sysazo.Incentive
 Namespace ConsumerSecure
 Partial Public Class SearchProductAdvanced
-    Inherits Web.PageBase
+    Inherits UI.PageBase
 
 #Region " Web Form Designer Generated Code "
 

@@ -1,5 +1,5 @@
 Namespace ConsumerSecure
 Partial Public Class ShoppingPromotion
-    Inherits Web.PageBase
+    Inherits UI.PageBase
 End Class
 End Namespace

@@ -31,7 +31,7 @@ Namespace UI.Controls
         ''' carries PageHelper.ShortcutPrefix.
         ''' </summary>
         Public ReadOnly Property GetShortCutKey( _
-           ByVal Full As Boolean) As String
+           ByVal Full As Boolean) As String Implements IShortcut.GetShortCutKey
             Get
                 If Full Then
                     Return PageHelper.ShortcutPrefix & m_strShortcutKey

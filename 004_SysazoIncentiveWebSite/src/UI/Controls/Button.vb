@@ -26,7 +26,7 @@ Namespace UI.Controls
         End Sub
 
         Public ReadOnly Property GetShortCutKey( _
-           ByVal Full As Boolean) As String
+           ByVal Full As Boolean) As String Implements IShortcut.GetShortCutKey
             Get
                 If Full Then
                     Return PageHelper.ShortcutPrefix & m_strShortcutKey

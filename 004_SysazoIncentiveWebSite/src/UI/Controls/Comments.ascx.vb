@@ -267,6 +267,49 @@ Partial Public Class Comments
         commentHtml.Append("</ol>")
     End Sub
 
+    ''' <summary>
+    ''' Posts the comment on the current content, or saves the edited one when the page is in
+    ''' edit mode (action=edit) for a comment the user may change. Name, mail and web address are
+    ''' kept for users who are not signed in. With the captcha on, a post that fails the check is
+    ''' dropped.
+    ''' </summary>
+    Private Sub lnkPostComment_Click(ByVal sender As Object, ByVal e As EventArgs) Handles lnkPostComment.Click
+        If SettingsManager.Get("general.captcha", "0") = "1" AndAlso IsSpam() Then Return
+        If String.IsNullOrEmpty(txtDescription.Text.Trim()) Then Return
+
+        Dim objComment As Comment = Nothing
+        Dim intCommentID As Integer
+
+        If Request.QueryString("action") = "edit" AndAlso Integer.TryParse(Request.QueryString("commentid"), intCommentID) Then
+            objComment = TryCast(ContentManager.Get(intCommentID), Comment)
+            If objComment Is Nothing OrElse Not (ContentManager.HasAccess(AccessMask.Administer, objComment.AccessMask) OrElse UserManager.CurrentUser.ID.Equals(objComment.CreatedBy)) Then Return
+        End If
+
+        If objComment Is Nothing Then
+            objComment = New Comment()
+            objComment.ParentID = CurrentContentPage.ID
+            objComment.Visible = True
+        End If
+
+        With objComment
+            .Title = txtDescription.Text.Trim().Ellipsis(50)
+            .Body = Server.HtmlEncode(txtDescription.Text.Trim())
+            If name.Visible Then
+                .ExternalName = name.Text
+                .ExternalEmail = email.Text
+                .ExternalUrl = url.Text
+            End If
+        End With
+
+        If objComment.ID = 0 Then
+            ContentManager.Insert(objComment, True)
+        Else
+            ContentManager.Update(objComment, False)
+        End If
+
+        Response.Redirect(CurrentContentPage.Url & "#" & objComment.ID.ToString())
+    End Sub
+
     Protected Function IsSpam() As Boolean
 
         If Session("antispam") Is Nothing Then

@@ -13,7 +13,7 @@ Namespace UI.Controls
         Inherits UserControlBase
 
         Public Sub New()
-            AddHandler lnkUploadFile.Click, AddressOf lnkUploadFile_Click
+            AddHandler Me.Init, Sub() AddHandler lnkUploadFile.Click, AddressOf lnkUploadFile_Click
         End Sub
 
 #Region " Life Cycle "
@@ -123,6 +123,54 @@ Namespace UI.Controls
 
 
             End If
+        End Sub
+
+        ''' <summary>
+        ''' Stores the uploaded file under the current content, with the description as its
+        ''' summary. A .zip file with "uncompress" checked is unpacked and each of its files stored.
+        ''' </summary>
+        Private Sub lnkUploadFile_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+            Dim objUpload As Telerik.Web.UI.UploadedFile = ctlUpload.UploadedFile
+            If objUpload Is Nothing Then
+                DisplayMessage(Resources.incentive.SelectFileBeforeUploading, True)
+                Return
+            End If
+
+            Dim objDirectory As IO.DirectoryInfo = FileManager.CreateUniqueTempDirectory()
+            Dim strPath As String = IO.Path.Combine(objDirectory.FullName, objUpload.GetName())
+            objUpload.SaveAs(strPath, True)
+
+            Try
+                If chkUncompress.Checked AndAlso objUpload.GetExtension().ToLower() = ".zip" Then
+                    Dim strFolder As String = IO.Path.Combine(objDirectory.FullName, "unzip")
+                    Dim objZip As New ICSharpCode.SharpZipLib.Zip.FastZip()
+                    objZip.ExtractZip(strPath, strFolder, Nothing)
+                    For Each strFile As String In IO.Directory.GetFiles(strFolder, "*", IO.SearchOption.AllDirectories)
+                        AddFile(strFile, Global.Sysazo.Incentive.Helpers.FileHelper.GetMimeType(strFile))
+                    Next
+                Else
+                    AddFile(strPath, objUpload.ContentType)
+                End If
+            Catch exc As Exception
+                LoggingManager.Log("Error uploading file", exc)
+                DisplayMessage(Resources.incentive.CouldNotAttachFile, True)
+            End Try
+
+            txtDescription.Text = ""
+            LoadFiles(ContentManager.GetChildren(CurrentContent.ID, ContentType.File))
+        End Sub
+
+        Private Sub AddFile(ByVal FilePath As String, ByVal MimeType As String)
+            Dim objFile As New File
+            With objFile
+                .ParentID = CurrentContent.ID
+                .Title = IO.Path.GetFileName(FilePath)
+                .Summary = txtDescription.Text
+                .MimeType = MimeType
+                .Size = CInt(New IO.FileInfo(FilePath).Length)
+                .UploadedPath = FilePath
+            End With
+            ContentManager.Insert(objFile, True)
         End Sub
 
         Public Sub lnkDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs)

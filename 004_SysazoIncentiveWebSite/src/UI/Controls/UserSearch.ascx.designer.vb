@@ -21,7 +21,7 @@ Partial Public Class UserSearch
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents lstType As Global.Sysazo.Incentive.Web.Site.DropDownList
+    Protected WithEvents lstType As Global.Sysazo.Incentive.Web.Site.UI.Controls.DropDownList
 
     '''<summary>
     '''txtSearch control.
@@ -30,7 +30,7 @@ Partial Public Class UserSearch
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents txtSearch As Global.Sysazo.Incentive.Web.Site.TextBox
+    Protected WithEvents txtSearch As Global.Sysazo.Incentive.Web.Site.UI.Controls.TextBox
 
     '''<summary>
     '''btnSearch control.
@@ -66,7 +66,7 @@ Partial Public Class UserSearch
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents lstAvailableRecords As Global.Sysazo.Incentive.Web.Site.ListBox
+    Protected WithEvents lstAvailableRecords As Global.Sysazo.Incentive.Web.Site.UI.Controls.ListBox
 
     '''<summary>
     '''btnAdd control.
@@ -93,6 +93,6 @@ Partial Public Class UserSearch
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents lstSelectedRecords As Global.Sysazo.Incentive.Web.Site.ListBox
+    Protected WithEvents lstSelectedRecords As Global.Sysazo.Incentive.Web.Site.UI.Controls.ListBox
 End Class
 End Namespace

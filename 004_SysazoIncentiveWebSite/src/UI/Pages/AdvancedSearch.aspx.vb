@@ -35,7 +35,7 @@ Namespace UI.Pages
 
         Protected Overrides Sub OnPreInit(ByVal e As System.EventArgs)
             MyBase.OnPreInit(e)
-            With CType(Master, site)
+            With CType(Master, MasterPages.site)
                 .BodyCssClass = "settings advancedsearch"
                 .ShowSearch = False
                 .HelpID = "advancedsearch"

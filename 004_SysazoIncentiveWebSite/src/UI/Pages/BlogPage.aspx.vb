@@ -45,7 +45,7 @@ Namespace UI.Pages
             MyBase.OnPreInit(e)
             ValidatePageRequest()
             ValidatePageRequest(ContentType.Blog)
-            With CType(Master, site)
+            With CType(Master, MasterPages.site)
                 .BodyCssClass = "blog"
                 .SelectedMenu = "blog"
                 .HelpID = "blog"
@@ -150,7 +150,7 @@ Namespace UI.Pages
                 .PageIndex = intPageIndex
                 .PageSize = m_intPageSize
                 .Count = intHitCount
-                .ContentType = ContentType.BlogPosting
+                .ContentType = ContentType.Post
                 .Deep = False
                 .SortItems = objSort
                 If blnDateFilter Then

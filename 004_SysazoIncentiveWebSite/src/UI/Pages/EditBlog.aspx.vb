@@ -481,6 +481,16 @@ Namespace UI.Pages
             Response.Redirect(CurrentContent.Url)
         End Sub
 
+        ''' <summary>
+        ''' The files of the blog's posts get the blog's access list too (the posts themselves get
+        ''' it through SetChildAcl).
+        ''' </summary>
+        Private Sub SetAclForPosts(ByVal colAccess As List(Of AccessControlEntry))
+            For Each objPost As Content In ContentManager.GetChildren(CurrentContent.ID, ContentType.Post)
+                ContentHelper.SetChildAcl(objPost.ID, ContentType.File, colAccess, AccessMask.Administer)
+            Next
+        End Sub
+
 #End Region
 
 #Region " Menu "

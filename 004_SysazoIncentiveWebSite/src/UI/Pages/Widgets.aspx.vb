@@ -12,7 +12,7 @@ Namespace UI.Pages
 
             MyBase.OnPreInit(e)
 
-            With CType(Master, site)
+            With CType(Master, MasterPages.site)
                 .SelectedMenu = "widgets"
                 .BodyCssClass = "widgets"
                 .HelpID = "widgets"
