@@ -16,7 +16,7 @@ Namespace UI.Controls
 
         Protected Overrides ReadOnly Property IsReadOnly() As Boolean
             Get
-                Return CurrentContent Is Nothing OrElse Not ContentManager.HasAccess(CurrentContent.ID, AccessMask.Update)
+                Return CurrentContent Is Nothing OrElse Not ContentManager.HasAccess(CurrentContent.ID, AccessMask.Write)
             End Get
         End Property
 
