@@ -14,7 +14,7 @@ namespace Sysazo.Incentive.Model
     /// live on their subclasses.
     /// </summary>
     [Serializable]
-    public abstract class Content
+    public abstract class Content : ILikeable
     {
         private AttributeDictionary attributes = new AttributeDictionary();
 

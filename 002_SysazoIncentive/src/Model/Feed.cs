@@ -1,4 +1,5 @@
 using System;
+using Sysazo.Incentive.Logic;
 
 namespace Sysazo.Incentive.Model
 {
@@ -24,7 +25,7 @@ namespace Sysazo.Incentive.Model
         public string Filter { get; set; }
     }
 
-    public class FeedItem
+    public class FeedItem : ILikeable
     {
         public int ID { get; set; }
         public int FeedID { get; set; }
@@ -36,6 +37,14 @@ namespace Sysazo.Incentive.Model
         public DateTime Published { get; set; }
         public DateTime? Updated { get; set; }
         public int Likes { get; set; }
+
+        /// <summary>
+        /// The feed the item was read from.
+        /// </summary>
+        public Feed Feed
+        {
+            get { return FeedManager.Get(FeedID); }
+        }
     }
 
     /// <summary>

@@ -123,7 +123,7 @@ namespace Sysazo.Incentive.Model
     /// <summary>
     /// A status message of a user, with its likes.
     /// </summary>
-    public class UserStatus
+    public class UserStatus : ILikeable
     {
         public int ID { get; set; }
         public int UserID { get; set; }
