@@ -74,7 +74,7 @@ Public Class JobQueueManager
                                 Console.WriteLine(strPosition)
                             Else
                                 Console.SetCursorPosition(CInt(dictPosition(i).Split("|"c)(0)) + 1, CInt(dictPosition(i).Split("|"c)(1)))
-                                Console.Write(m_objJobList(i).Instance.Status & Space(20))
+                                Console.Write(m_objJobList(i).Instance.Status & Strings.Space(20))
                                 ' intRowPos is the lowest row written so far; the cursor goes back
                                 ' there so new labels print below the old ones.
                                 Console.SetCursorPosition(0, intRowPos)
@@ -153,7 +153,7 @@ Public Class JobQueueManager
         Dim objItem As JobItem
 
         ' A missing or unreadable file returns before the job list is created.
-        If File.Exists(m_strWebPath & "\App_Data\settings\job.xml") Then
+        If IO.File.Exists(m_strWebPath & "\App_Data\settings\job.xml") Then
             doc = New XmlDocument()
             Try
                 doc.Load(m_strWebPath & "\App_Data\settings\job.xml")
