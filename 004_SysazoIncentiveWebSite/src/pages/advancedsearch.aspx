@@ -1,0 +1,16 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Sysazo.Incentive.Web.Site.UI.Pages.AdvancedSearch" MasterPageFile="~/masterpages/site.master" %>
+<asp:Content ContentPlaceHolderID="ctlTopPH" runat="server">
+    <incentive:FormBody ID="ctlForm" runat="server">
+        <asp:Panel ID="pnlSearch2" runat="server"></asp:Panel>
+        <incentive:TextBox ID="txtAnd" runat="server"></incentive:TextBox>
+        <incentive:TextBox ID="txtExact" runat="server"></incentive:TextBox>
+        <incentive:TextBox ID="txtOr" runat="server"></incentive:TextBox>
+        <incentive:TextBox ID="txtExclude" runat="server"></incentive:TextBox>
+        <incentive:DropDownList ID="drpDate" runat="server"></incentive:DropDownList>
+        <asp:RadioButtonList ID="radType" runat="server"></asp:RadioButtonList>
+        <asp:CheckBoxList ID="chkFilter" runat="server"></asp:CheckBoxList>
+        <asp:Button ID="btnSearchHidden" runat="server" Text="<%$ Resources:incentive, Search %>"></asp:Button>
+        <incentive:Button ID="btnSearch" runat="server" Text="<%$ Resources:incentive, Search %>"></incentive:Button>
+        <incentive:Anchor ID="btnCancel" runat="server"><asp:Literal runat="server" Text="<%$ Resources:incentive, Cancel %>" /></incentive:Anchor>
+    </incentive:FormBody>
+</asp:Content>

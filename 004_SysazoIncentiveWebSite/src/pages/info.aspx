@@ -1,0 +1,37 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Sysazo.Incentive.Web.Site.UI.Pages.InfoPage" MasterPageFile="~/masterpages/site.master" %>
+<asp:Content ContentPlaceHolderID="ctlTopPH" runat="server">
+    <incentive:FormBody ID="ctlForm" runat="server">
+        <asp:Literal ID="txtID" runat="server"></asp:Literal>
+        <asp:Literal ID="txtAuthor" runat="server"></asp:Literal>
+        <uc:DatePicker ID="created" runat="server"></uc:DatePicker>
+        <asp:Literal ID="txtLastChanged" runat="server"></asp:Literal>
+        <asp:Literal ID="txtNumberOfViews" runat="server"></asp:Literal>
+        <incentive:FormBodyItem ID="lblUniqueName" runat="server">
+            <asp:TextBox ID="txtUniqueName" runat="server"></asp:TextBox>
+        </incentive:FormBodyItem>
+        <incentive:FormBodyItem ID="lblFunctions" runat="server">
+            <incentive:CheckBox ID="chkAllowComments" runat="server"></incentive:CheckBox>
+            <incentive:CheckBox ID="chkAllowFiles" runat="server"></incentive:CheckBox>
+            <incentive:CheckBox ID="chkVisible" runat="server"></incentive:CheckBox>
+            <incentive:CheckBox ID="chkShowSubPages" runat="server"></incentive:CheckBox>
+            <incentive:CheckBox ID="chkShowRelations" runat="server"></incentive:CheckBox>
+            <incentive:CheckBox ID="chkShowWidgets" runat="server"></incentive:CheckBox>
+            <incentive:CheckBox ID="chkShowFunctions" runat="server"></incentive:CheckBox>
+        </incentive:FormBodyItem>
+        <incentive:FormBodyItem ID="lblPublishDate" runat="server">
+            <a id="ancSetPublish" runat="server"></a>
+            <div id="divPublish" runat="server"></div>
+            <uc:DatePicker ID="ctlPublishDate" runat="server"></uc:DatePicker>
+            <uc:DatePicker ID="ctlExpireDate" runat="server"></uc:DatePicker>
+        </incentive:FormBodyItem>
+        <incentive:FormBodyItem ID="lblRevisions" runat="server">
+            <p id="pNoRevisions" runat="server"></p>
+            <asp:LinkButton ID="lnkCompare" runat="server"></asp:LinkButton>
+            <asp:Repeater ID="repRevisions" runat="server"></asp:Repeater>
+            <asp:HiddenField ID="hdnLeft" runat="server"></asp:HiddenField>
+            <asp:HiddenField ID="hdnRight" runat="server"></asp:HiddenField>
+        </incentive:FormBodyItem>
+        <incentive:Button ID="btnSave" runat="server" Text="<%$ Resources:incentive, Save %>"></incentive:Button>
+        <incentive:Anchor ID="btnCancel" runat="server"><asp:Literal runat="server" Text="<%$ Resources:incentive, Cancel %>" /></incentive:Anchor>
+    </incentive:FormBody>
+</asp:Content>

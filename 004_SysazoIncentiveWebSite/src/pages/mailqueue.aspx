@@ -1,0 +1,13 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Sysazo.Incentive.Web.Site.UI.Pages.MailQueuePage" MasterPageFile="~/masterpages/site.master" %>
+<asp:Content ContentPlaceHolderID="ctlTopPH" runat="server">
+    <incentive:FormBody ID="ctlForm" runat="server">
+        <asp:UpdatePanel ID="ctlUpd1" runat="server" UpdateMode="Conditional"><ContentTemplate></ContentTemplate></asp:UpdatePanel>
+        <div id="divResult" runat="server"></div>
+        <incentive:Repeater ID="repList" runat="server"></incentive:Repeater>
+        <uc:NavigationPanel ID="ctlNavPanel" runat="server"></uc:NavigationPanel>
+        <div id="divResultInfo" runat="server"></div>
+        <incentive:Button ID="btnCancel" runat="server" Text="<%$ Resources:incentive, Cancel %>"></incentive:Button>
+        <incentive:AnchorButton ID="btnResetStatus" runat="server"></incentive:AnchorButton>
+        <incentive:AnchorButton ID="btnDeleteMail" runat="server"></incentive:AnchorButton>
+    </incentive:FormBody>
+</asp:Content>

@@ -1,0 +1,18 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Sysazo.Incentive.Web.Site.UI.Setup._authentication" MasterPageFile="~/setup/setup.master" %>
+<asp:Content ContentPlaceHolderID="contentPlh" runat="server">
+    <asp:RadioButton ID="radForms" runat="server" GroupName="mode"></asp:RadioButton>
+    <asp:RadioButton ID="radWindows" runat="server" GroupName="mode"></asp:RadioButton>
+    <asp:TextBox ID="txtUsername" runat="server"></asp:TextBox>
+    <div id="msgUsername" runat="server"></div>
+    <asp:TextBox ID="txtPassword" runat="server" TextMode="Password"></asp:TextBox>
+    <div id="msgPassword" runat="server"></div>
+    <asp:TextBox ID="txtPassword2" runat="server" TextMode="Password"></asp:TextBox>
+    <div id="msgPassword2" runat="server"></div>
+    <asp:TextBox ID="txtAdUsername" runat="server"></asp:TextBox>
+    <div id="msgAdUsername" runat="server"></div>
+    <asp:TextBox ID="txtAdPassword" runat="server" TextMode="Password"></asp:TextBox>
+    <div id="msgAdPassword" runat="server"></div>
+</asp:Content>
+<asp:Content ContentPlaceHolderID="navigationPlh" runat="server">
+    <asp:LinkButton ID="btnNext" runat="server" Text="Next"></asp:LinkButton>
+</asp:Content>
