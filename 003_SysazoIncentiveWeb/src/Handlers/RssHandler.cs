@@ -77,7 +77,7 @@ namespace Sysazo.Incentive.Web.Handlers
                     }
                     break;
                 case "feeds":
-                    foreach (FeedItem feed in FeedManager.GetFeedItemsByPackage(rootContent.ID, 0, 20, out totalRecords))
+                    foreach (FeedItem feed in FeedManager.GetFeedItemsByPackage(rootContent.ID, 0, 20, ref totalRecords))
                     {
                         items.Add(CreateRssItem(feed.ItemUrl, feed.Title, feed.Published.ToString("r"), feed.Body, "", null, ""));
                     }

@@ -12,6 +12,7 @@ using Sysazo.Incentive.Model;
 using Sysazo.Incentive.Web.Helper;
 using Sysazo.Incentive.Web.UI.Managers;
 using System.Text;
+using Content = Sysazo.Incentive.Model.Content;
 
 namespace Sysazo.Incentive.Web.UI.Macro
 {
