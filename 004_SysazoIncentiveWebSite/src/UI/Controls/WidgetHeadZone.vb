@@ -102,7 +102,7 @@ Namespace UI.Controls
 
             ' Verify icon
             If Not String.IsNullOrEmpty(widgetValue) AndAlso File.Exists(Me.Server.MapPath("~/public/widgets/") & widgetValue & "-icon.png") Then
-                widgetIcon = String.Format("{0}public/widgets/" & widgetValue & "-icon.png", Helper.PathHelper.RootUrl())
+                widgetIcon = String.Format("{0}public/widgets/" & widgetValue & "-icon.png", Web.Helper.PathHelper.RootUrl())
             End If
 
             With writer
@@ -189,11 +189,11 @@ Namespace UI.Controls
 
             ' The key is per widget name, so a widget's stylesheet is appended once per page even
             ' when several instances are shown.
-            If System.IO.File.Exists(String.Format("{0}public\widgets\{1}.css", Helper.PathHelper.RootDir(), strWidgetName)) AndAlso Not Page.ClientScript.IsStartupScriptRegistered(String.Format("widgetcss_{0}", strWidgetName)) Then
+            If System.IO.File.Exists(String.Format("{0}public\widgets\{1}.css", Web.Helper.PathHelper.RootDir(), strWidgetName)) AndAlso Not Page.ClientScript.IsStartupScriptRegistered(String.Format("widgetcss_{0}", strWidgetName)) Then
 
                 ' The link is added through a startup script that jQuery appends to head on
                 ' document ready, rather than through Page.Header.
-                ScriptManager.RegisterStartupScript(Page, Me.GetType(), String.Format("widgetcss_{0}", strWidgetName), String.Format(vbCrLf & "$(document).ready(function() {{ $('head').append('<link rel=""stylesheet"" href=""{0}public/widgets/{1}.css"" type=""text/css"" />'); }} );" & vbCrLf, Helper.PathHelper.RootUrl(), strWidgetName), True)
+                ScriptManager.RegisterStartupScript(Page, Me.GetType(), String.Format("widgetcss_{0}", strWidgetName), String.Format(vbCrLf & "$(document).ready(function() {{ $('head').append('<link rel=""stylesheet"" href=""{0}public/widgets/{1}.css"" type=""text/css"" />'); }} );" & vbCrLf, Web.Helper.PathHelper.RootUrl(), strWidgetName), True)
             End If
         End Sub
 

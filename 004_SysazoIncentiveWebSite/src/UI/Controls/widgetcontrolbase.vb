@@ -6,7 +6,7 @@ Namespace UI.Controls
     ''' Base for widget user controls. Every setting lives in view state, so it survives postbacks.
     ''' </summary>
     Public Class WidgetControlBase
-        Inherits UserControlBase
+        Inherits Web.UI.Base.WidgetControlBase
 
 #Region "Constructor"
 

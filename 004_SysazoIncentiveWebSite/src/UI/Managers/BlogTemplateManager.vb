@@ -171,7 +171,7 @@ Namespace UI.Managers
                 Try
                     ' The stylesheet belongs to the selected template and is added before the
                     ' control check, so it stays even when the default control is loaded below.
-                    If File.Exists(String.Format("{0}public\blogtemplates\{1}.css", Helper.PathHelper.RootDir(), objBlogTemplateItem.ID)) Then
+                    If File.Exists(String.Format("{0}public\blogtemplates\{1}.css", Web.Helper.PathHelper.RootDir(), objBlogTemplateItem.ID)) Then
                         Dim objLink As New HtmlControls.HtmlLink
                         With objLink
                             .Href = String.Format("~/public/blogtemplates/{0}.css", objBlogTemplateItem.ID)
@@ -182,7 +182,7 @@ Namespace UI.Managers
                         PageRef.Header.Controls.Add(objLink)
                     End If
 
-                    If File.Exists(String.Format("{0}public\blogtemplates\{1}.ascx", Helper.PathHelper.RootDir(), objBlogTemplateItem.ID)) Then
+                    If File.Exists(String.Format("{0}public\blogtemplates\{1}.ascx", Web.Helper.PathHelper.RootDir(), objBlogTemplateItem.ID)) Then
                         ctlTemplate = PageRef.LoadControl(String.Format("~/public/blogtemplates/{0}.ascx", objBlogTemplateItem.ID))
                     Else
                         ' Load first in list

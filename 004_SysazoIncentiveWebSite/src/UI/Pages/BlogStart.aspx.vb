@@ -61,8 +61,8 @@ Namespace UI.Pages
 
             ' The same URLs as the visible RSS anchors are also registered as feed links for the
             ' page.
-            Helper.ContentHelper.AddRssLink(Page, anchorRSS.HRef, Web.Site.Resources.incentive.RecentBlogPostings)
-            Helper.ContentHelper.AddRssLink(Page, anchorCommentsRSS.HRef, Web.Site.Resources.incentive.LatestComments)
+            Web.Helper.ContentHelper.AddRssLink(Page, anchorRSS.HRef, Web.Site.Resources.incentive.RecentBlogPostings)
+            Web.Helper.ContentHelper.AddRssLink(Page, anchorCommentsRSS.HRef, Web.Site.Resources.incentive.LatestComments)
 
             ' This uses the same policy as the create link, so the "or" text is hidden whenever
             ' that link is.
@@ -82,7 +82,7 @@ Namespace UI.Pages
 
             LoadMyBlogs()
 
-            Helper.ContentHelper.SetMetaInformation(Page, Nothing, Web.Site.Resources.incentive.BlogSpace, Nothing)
+            Web.Helper.ContentHelper.SetMetaInformation(Page, Nothing, Web.Site.Resources.incentive.BlogSpace, Nothing)
         End Sub
 
 #End Region

@@ -37,9 +37,9 @@ Namespace UI.Pages
             MyBase.OnLoad(e)
 
             'set page title, meta description and keywords
-            Helper.ContentHelper.SetMetaInformation(Page, Nothing, Resources.incentive.Policies, Nothing)
+            Web.Helper.ContentHelper.SetMetaInformation(Page, Nothing, Resources.incentive.Policies, Nothing)
 
-            btnCancel.HRef = String.Format("{0}settings", Helper.PathHelper.RootUrl())
+            btnCancel.HRef = String.Format("{0}settings", Web.Helper.PathHelper.RootUrl())
 
             If Not Page.IsPostBack Then
                 lstUserGroups.Items.Add(New ListItem(Resources.incentive.Everyone, "default"))
@@ -135,7 +135,7 @@ Namespace UI.Pages
 
             ' The script is registered through ScriptManager so the redirect also runs after a
             ' partial postback.
-            ScriptManager.RegisterClientScriptBlock(Page, Me.GetType(), "redirect", "window.location.href = '" & Helper.PathHelper.RootUrl() & "pages/settings.aspx';", True)
+            ScriptManager.RegisterClientScriptBlock(Page, Me.GetType(), "redirect", "window.location.href = '" & Web.Helper.PathHelper.RootUrl() & "pages/settings.aspx';", True)
         End Sub
 
         Private Sub btnRemove_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnRemove.Click

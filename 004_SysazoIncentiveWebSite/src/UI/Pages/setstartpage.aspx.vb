@@ -13,12 +13,12 @@ Namespace UI.Pages
             If Not (String.IsNullOrEmpty(Request.QueryString("url"))) AndAlso UserManager.CurrentUser IsNot Nothing Then
                 Dim redirect As String
 
-                If Helper.PathHelper.RootUrl = "/" Then
+                If Web.Helper.PathHelper.RootUrl = "/" Then
                     redirect = Request.QueryString("url").ToLower()
                 Else
                     ' Stored relative to the root. For example, "/portal/Wiki/Home.aspx" with root
                     ' "/portal/" becomes "wiki/home.aspx".
-                    redirect = Request.QueryString("url").ToLower().Replace(Helper.PathHelper.RootUrl.ToLower(), "")
+                    redirect = Request.QueryString("url").ToLower().Replace(Web.Helper.PathHelper.RootUrl.ToLower(), "")
                 End If
 
                 ' Keeps RootUrl & redirect from doubling the slash when the root is "/".
@@ -27,7 +27,7 @@ Namespace UI.Pages
                 UserManager.CurrentUser.Profile.Attributes("startpage") = redirect
                 Logic.UserManager.Update(UserManager.CurrentUser, False)
 
-                Response.Redirect(String.Format("{0}{1}", Helper.PathHelper.RootUrl, redirect))
+                Response.Redirect(String.Format("{0}{1}", Web.Helper.PathHelper.RootUrl, redirect))
             End If
         End Sub
     End Class

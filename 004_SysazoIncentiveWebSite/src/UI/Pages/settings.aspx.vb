@@ -180,9 +180,9 @@ Namespace UI.Pages
         ''' </summary>
         Private Function GetSettingUrl(ByVal objNode As XmlElement) As String
             If String.IsNullOrEmpty(objNode.GetAttribute("url")) Then
-                Return String.Concat(Helper.PathHelper.RootUrl, "pages/editsetting.aspx?sectionid=", objNode.GetAttribute("id"))
+                Return String.Concat(Web.Helper.PathHelper.RootUrl, "pages/editsetting.aspx?sectionid=", objNode.GetAttribute("id"))
             Else
-                Return String.Concat(Helper.PathHelper.RootUrl, objNode.GetAttribute("url"))
+                Return String.Concat(Web.Helper.PathHelper.RootUrl, objNode.GetAttribute("url"))
             End If
         End Function
 
