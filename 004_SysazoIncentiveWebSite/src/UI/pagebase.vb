@@ -3,6 +3,7 @@ Imports System.Web
 Imports Sysazo.Incentive.Web.UI.Managers
 Imports Sysazo.Incentive.Configuration
 Imports Sysazo.Incentive.Model
+Imports File = System.IO.File
 Imports Sysazo.Incentive.Security
 Imports Sysazo.Incentive.Logic
 Imports Sysazo.Incentive.Data
@@ -160,9 +161,9 @@ Namespace UI
                 ' Wiki and blog content pass their section name on for the meta data; all other
                 ' content passes none.
                 Select Case Me.CurrentContent.Type
-                    Case ContentType.Article
+                    Case Model.ContentType.Article
                         ContentHelper.SetMetaInformation(Me, Me.CurrentContent, Global.Sysazo.Incentive.Web.Site.Resources.incentive.WikiCentral, Nothing)
-                    Case ContentType.Post, ContentType.Blog
+                    Case Model.ContentType.Post, Model.ContentType.Blog
                         ContentHelper.SetMetaInformation(Me, Me.CurrentContent, Global.Sysazo.Incentive.Web.Site.Resources.incentive.BlogSpace, Nothing)
                     Case Else
                         ContentHelper.SetMetaInformation(Me, Me.CurrentContent, Nothing, Nothing)

@@ -4,6 +4,7 @@ Imports System.Web.UI.WebControls
 Imports Telerik.Web.UI
 Imports Sysazo.Incentive
 Imports Sysazo.Incentive.Model
+Imports Content = Sysazo.Incentive.Model.Content
 Imports Sysazo.Incentive.Collections
 Imports Sysazo.Incentive.Web.UI
 Imports Sysazo.Incentive.Logic

@@ -3,6 +3,7 @@ Imports System.Web
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
 Imports Sysazo.Incentive.Model
+Imports Content = Sysazo.Incentive.Model.Content
 Imports Sysazo.Incentive.Web.UI
 
 

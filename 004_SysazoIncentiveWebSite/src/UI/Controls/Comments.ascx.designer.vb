@@ -12,7 +12,7 @@ Partial Public Class Comments
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents menu As Global.System.Web.UI.WebControls.Menu
+    Protected WithEvents menu As Global.Sysazo.Incentive.Web.Site.UI.Controls.Menu
 
     '''<summary>
     '''name control.

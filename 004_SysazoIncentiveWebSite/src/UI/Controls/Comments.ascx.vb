@@ -52,14 +52,14 @@ Partial Public Class Comments
         Dim objAccess As AccessMask = ContentManager.GetAccessMask(CurrentContentPage.ID)
         Dim intCommentID As Integer
 
-        menu.Items.Add(New WebControls.MenuItem(Resources.incentive.Comments))
+        menu.Items.Add(New UI.MenuItem(Resources.incentive.Comments))
 
         If Me.CurrentContentPage Is Nothing Then
             Me.Visible = False
             Return
         End If
 
-        Dim addComment As New WebControls.MenuItem
+        Dim addComment As New UI.MenuItem
         With addComment
             .ClientClick = "ShowCommentForm(this);"
             If Request.QueryString("action") = "edit" Then
@@ -254,7 +254,7 @@ Partial Public Class Comments
                 commentHtml.AppendFormat("<a href=""{0}?commentid={1}&action=delete"" class=""edit"" onclick=""return window.confirm('{2}');"">{3}</a>" & vbCrLf, CurrentContentPage.Url, c.ID, Resources.incentive.DeleteComment, Resources.incentive.Delete)
             End If
 
-            commentHtml.AppendFormat("<p class=""description"">{0}</p>", StringHelper.ConvertUrlsToLinks(c.Body))
+            commentHtml.AppendFormat("<p class=""description"">{0}</p>", Helper.StringHelper.ConvertUrlsToLinks(c.Body))
             commentHtml.Append("<div class=""replyarea""></div>")
 
             If c.CommentCount > 0 Then

@@ -2,6 +2,7 @@ Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
 Imports Sysazo.Incentive.Logic
 Imports Sysazo.Incentive.Model
+Imports Content = Sysazo.Incentive.Model.Content
 Imports Sysazo.Incentive.Web.Site.Helper
 Imports Sysazo.Incentive.Web.Site.Resources
 Imports Sysazo.Incentive.Web.Helper

@@ -9,6 +9,7 @@ Imports Sysazo.Incentive
 Imports Sysazo.Incentive.Collections
 Imports Sysazo.Incentive.Logic
 Imports Sysazo.Incentive.Model
+Imports Content = Sysazo.Incentive.Model.Content
 Imports Sysazo.Incentive.Web.Helper
 
 Namespace UI.Controls

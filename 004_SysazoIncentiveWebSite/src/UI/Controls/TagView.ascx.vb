@@ -4,6 +4,7 @@ Imports Telerik.Web.UI
 Imports Sysazo.Incentive.Logic
 Imports Sysazo.Incentive.DataBase
 Imports Sysazo.Incentive.Model
+Imports Content = Sysazo.Incentive.Model.Content
 Imports Sysazo.Incentive.Web.Site.Helper
 Imports Sysazo.Incentive.Web.Site.Resources
 Imports Sysazo.Incentive.Web.UI.Managers

@@ -6,6 +6,7 @@ Imports System.Threading
 Imports System.IO
 Imports Sysazo.Incentive
 Imports Sysazo.Incentive.Model
+Imports File = System.IO.File
 Imports Sysazo.Incentive.Logic
 Imports Sysazo.Incentive.Web.UI
 Imports Sysazo.Incentive.Web.UI.Managers

@@ -2,6 +2,7 @@ Imports Sysazo.Incentive.Extensions
 Imports Sysazo.Incentive.Helper
 Imports Sysazo.Incentive.Logic
 Imports Sysazo.Incentive.Model
+Imports Content = Sysazo.Incentive.Model.Content
 Imports Sysazo.Incentive.Web.Helper
 Imports Sysazo.Incentive.Web.Site.UI.MasterPages
 Imports Sysazo.Incentive.Web.Site.UI.Managers
@@ -44,7 +45,7 @@ Namespace UI.Pages
         Protected Overrides Sub OnPreInit(ByVal e As System.EventArgs)
             MyBase.OnPreInit(e)
             ValidatePageRequest()
-            ValidatePageRequest(ContentType.Blog)
+            ValidatePageRequest(Model.ContentType.Blog)
             With CType(Master, MasterPages.site)
                 .BodyCssClass = "blog"
                 .SelectedMenu = "blog"
@@ -125,16 +126,16 @@ Namespace UI.Pages
             Integer.TryParse(hdnHitCount.Value, intHitCount)
 
             If Not String.IsNullOrEmpty(Request.QueryString("month")) AndAlso _
-            DateTime.TryParseExact(String.Format("{0}010001", Request.QueryString("month")), "yyyyMMddHHmm", Nothing, Globalization.DateTimeStyles.AdjustToUniversal, dtmFrom) AndAlso _
-            DateTime.TryParseExact(String.Format("{0}{1}2359", dtmFrom.ToString("yyyyMM"), Date.DaysInMonth(dtmFrom.Year, dtmFrom.Month)), "yyyyMMddHHmm", Nothing, Globalization.DateTimeStyles.AdjustToUniversal, dtmTo) Then
+            DateTime.TryParseExact(String.Format("{0}010001", Request.QueryString("month")), "yyyyMMddHHmm", Nothing, System.Globalization.DateTimeStyles.AdjustToUniversal, dtmFrom) AndAlso _
+            DateTime.TryParseExact(String.Format("{0}{1}2359", dtmFrom.ToString("yyyyMM"), Date.DaysInMonth(dtmFrom.Year, dtmFrom.Month)), "yyyyMMddHHmm", Nothing, System.Globalization.DateTimeStyles.AdjustToUniversal, dtmTo) Then
 
                 blnDateFilter = True
 
                 locH2.Text = String.Format(Resources.incentive.Archive, dtmFrom.ToString("MMMM"))
 
             ElseIf Not String.IsNullOrEmpty(Request.QueryString("year")) AndAlso _
-                DateTime.TryParseExact(String.Format("{0}01010001", Request.QueryString("year")), "yyyyMMddHHmm", Nothing, Globalization.DateTimeStyles.AdjustToUniversal, dtmFrom) AndAlso _
-                DateTime.TryParseExact(String.Format("{0}12{1}2359", dtmFrom.ToString("yyyy"), Date.DaysInMonth(dtmFrom.Year, 12)), "yyyyMMddHHmm", Nothing, Globalization.DateTimeStyles.AdjustToUniversal, dtmTo) Then
+                DateTime.TryParseExact(String.Format("{0}01010001", Request.QueryString("year")), "yyyyMMddHHmm", Nothing, System.Globalization.DateTimeStyles.AdjustToUniversal, dtmFrom) AndAlso _
+                DateTime.TryParseExact(String.Format("{0}12{1}2359", dtmFrom.ToString("yyyy"), Date.DaysInMonth(dtmFrom.Year, 12)), "yyyyMMddHHmm", Nothing, System.Globalization.DateTimeStyles.AdjustToUniversal, dtmTo) Then
 
                 blnDateFilter = True
 
@@ -150,7 +151,7 @@ Namespace UI.Pages
                 .PageIndex = intPageIndex
                 .PageSize = m_intPageSize
                 .Count = intHitCount
-                .ContentType = ContentType.Post
+                .ContentType = Model.ContentType.Post
                 .Deep = False
                 .SortItems = objSort
                 If blnDateFilter Then

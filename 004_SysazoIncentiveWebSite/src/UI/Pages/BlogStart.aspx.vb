@@ -6,6 +6,8 @@ Imports System.Linq
 Imports Sysazo.Incentive.Web.Helper
 Imports Sysazo.Incentive.Collections
 Imports Sysazo.Incentive.Model
+Imports Content = Sysazo.Incentive.Model.Content
+Imports SortDirection = Sysazo.Incentive.Model.SortDirection
 Imports Sysazo.Incentive.Logic
 Imports Sysazo.Incentive.Extensions
 Imports Sysazo.Incentive.Web.Site.UI.MasterPages
@@ -40,7 +42,7 @@ Namespace UI.Pages
         Protected Overrides Sub OnPreInit(ByVal e As System.EventArgs)
             MyBase.OnPreInit(e)
             ' The master page must be of type site. Any other master makes this cast throw.
-            With CType(Me.Master, site)
+            With CType(Me.Master, MasterPages.site)
                 .SelectedMenu = "blog"
                 .BodyCssClass = "blogspace"
                 .HelpID = "blogstart"
@@ -92,7 +94,7 @@ Namespace UI.Pages
         Private Sub LoadTags()
             ' Loads up to 50 tags from blog posts only, in cloud order. The tag links point under
             ' blog/tag/.
-            Dim lstTags As IList(Of Tag) = TagManager.GetTagCloud(Nothing, 50, Model.TagSortOrder.Popularity, ContentType.Post)
+            Dim lstTags As IList(Of Tag) = TagManager.GetTagCloud(Nothing, 50, Model.TagSortOrder.Popularity, Model.ContentType.Post)
             With ctrlTagCloud
                 .UseAnchor = True
                 .LinkRootUrl = String.Format("{0}blog/tag/", PathHelper.RootUrl)
@@ -106,7 +108,7 @@ Namespace UI.Pages
             sorting.Add(New SortItem(SortColumn.Modified, SortDirection.Descending))
             With objQuery
                 .SortItems = sorting
-                .ContentType = ContentType.Post
+                .ContentType = Model.ContentType.Post
                 .PageIndex = PageIndex
                 .PageSize = m_intRecentNB
                 ' The total from the previous request is handed back to the query through its
@@ -151,7 +153,7 @@ Namespace UI.Pages
             sorting.Add(New SortItem(SortColumn.Popularity, SortDirection.Descending))
             With objQuery
                 .SortItems = sorting
-                .ContentType = ContentType.Post
+                .ContentType = Model.ContentType.Post
                 .PageIndex = PageIndex
                 .PageSize = m_intMostViewed
                 ' This is a rolling 30-day window measured from the server's local clock, so
@@ -190,7 +192,7 @@ Namespace UI.Pages
             sorting.Add(New SortItem(SortColumn.Created, SortDirection.Descending))
             With objQuery
                 .SortItems = sorting
-                .ContentType = ContentType.Comment
+                .ContentType = Model.ContentType.Comment
                 .PageIndex = PageIndex
                 .PageSize = m_intComments
                 .Space = Space.Blog
@@ -222,7 +224,7 @@ Namespace UI.Pages
         End Sub
 
         Private Sub LoadMyBlogs()
-            Dim lst As PagedList(Of Content) = ContentManager.GetForUser(UserManager.CurrentUser.ID, ContentType.Blog, ChangeItemType.CreatedBy, 0, 0, 0)
+            Dim lst As PagedList(Of Content) = ContentManager.GetForUser(UserManager.CurrentUser.ID, Model.ContentType.Blog, ChangeItemType.CreatedBy, 0, 0, 0)
             ' The whole "my blogs" block is hidden when the current user owns no blogs.
             If lst.Count = 0 Then
                 divMyBlogs.Visible = False

@@ -88,11 +88,11 @@ Namespace UI.Pages
                 lblDescription.Text = String.Format(Resources.incentive.UserProfileText, _
                                         m_objUser.Name, _
                                         String.Format("{0}search/{1}/post", PathHelper.RootUrl(), m_objUser.ID), _
-                                        ContentManager.GetCount(Nothing, m_objUser.ID, ContentType.Blog), _
+                                        ContentManager.GetCount(Nothing, m_objUser.ID, Model.ContentType.Blog), _
                                         String.Format("{0}search/{1}/article", PathHelper.RootUrl(), m_objUser.ID), _
-                                        ContentManager.GetCount(Nothing, m_objUser.ID, ContentType.article), _
+                                        ContentManager.GetCount(Nothing, m_objUser.ID, Model.ContentType.article), _
                                         String.Format("{0}search/{1}/comment", PathHelper.RootUrl(), m_objUser.ID), _
-                                        ContentManager.GetCount(Nothing, m_objUser.ID, ContentType.comment))
+                                        ContentManager.GetCount(Nothing, m_objUser.ID, Model.ContentType.comment))
 
                 If CanEditProfile() Then
 

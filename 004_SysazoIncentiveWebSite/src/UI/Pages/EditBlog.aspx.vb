@@ -5,6 +5,7 @@ Imports System.Web.UI.HtmlControls
 Imports Sysazo.Incentive
 Imports Sysazo.Incentive.Logic
 Imports Sysazo.Incentive.Model
+Imports Content = Sysazo.Incentive.Model.Content
 Imports Sysazo.Incentive.Extensions
 Imports Sysazo.Incentive.Web.Helper
 
@@ -134,7 +135,7 @@ Namespace UI.Pages
                                 If acl.UserID IsNot Nothing Then
                                     user = UserManager.Get((acl.UserID))
                                 Else
-                                    group = UserManager.GetUserGroup((acl.UserGroupID))
+                                    group = UserManager.GetUserGroup(acl.UserGroupID.Value)
                                 End If
 
                                 'Add User or Group to Readers as need be for Edit Mode
@@ -249,7 +250,7 @@ Namespace UI.Pages
 
                 ' The avatar row is hidden unless AllowedChildren includes Blog. Blogs created by
                 ' AddPage always include it.
-                If Not CType(CurrentContent.AllowedChildren And ContentType.Blog, Byte?) = CByte(ContentType.Blog) Then lblAvatar.Visible = False
+                If Not CType(CurrentContent.AllowedChildren And Model.ContentType.Blog, Byte?) = CByte(Model.ContentType.Blog) Then lblAvatar.Visible = False
 
             ElseIf strAction.Equals("add") Then
                 frmEdit.Title = Resources.incentive.CreateBlog
@@ -408,7 +409,7 @@ Namespace UI.Pages
                 .Summary = txtDescription.Text.Tidy
                 .Body = txtBlogspot.Content
                 .Visible = blnVisible
-                .AllowedChildren = ContentType.Blog Or ContentType.Post Or ContentType.Article
+                .AllowedChildren = Model.ContentType.Blog Or Model.ContentType.Post Or Model.ContentType.Article
                 .Template = lstCustomPages.SelectedValue
 
                 ' Author
@@ -473,7 +474,7 @@ Namespace UI.Pages
                 colAccess = ProcessAcl(colAccess)
                 ContentManager.SetAccessControlList(CurrentContent.ID, colAccess, False, AccessMask.Administer)
                 ' The same list is applied to child blogs and posts.
-                ContentHelper.SetChildAcl(CurrentContent.ID, ContentType.Blog Or ContentType.Post, colAccess, AccessMask.Administer)
+                ContentHelper.SetChildAcl(CurrentContent.ID, Model.ContentType.Blog Or Model.ContentType.Post, colAccess, AccessMask.Administer)
 
                 SetAclForPosts(colAccess)
             End If
@@ -486,8 +487,8 @@ Namespace UI.Pages
         ''' it through SetChildAcl).
         ''' </summary>
         Private Sub SetAclForPosts(ByVal colAccess As List(Of AccessControlEntry))
-            For Each objPost As Content In ContentManager.GetChildren(CurrentContent.ID, ContentType.Post)
-                ContentHelper.SetChildAcl(objPost.ID, ContentType.File, colAccess, AccessMask.Administer)
+            For Each objPost As Content In ContentManager.GetChildren(CurrentContent.ID, Model.ContentType.Post)
+                ContentHelper.SetChildAcl(objPost.ID, Model.ContentType.File, colAccess, AccessMask.Administer)
             Next
         End Sub
 

@@ -18,10 +18,10 @@ Namespace UI.Pages
 
       MyBase.OnPreInit(e)
 
-      If Me.CurrentContent.Type <> ContentType.Article Then Throw New Exception("Current content type is not applicable.")
+      If Me.CurrentContent.Type <> Model.ContentType.Article Then Throw New Exception("Current content type is not applicable.")
 
       With CType(Master, MasterPageBase)
-        If Me.CurrentContent.Type = ContentType.Blog Then
+        If Me.CurrentContent.Type = Model.ContentType.Blog Then
           .SelectedMenu = "blog"
         Else
           .SelectedMenu = "wiki"
@@ -55,7 +55,7 @@ Namespace UI.Pages
       If Not Me.Page.IsPostBack Then
 
         ' With no child pages there is nothing to apply to, so the scope choice is hidden.
-        If ContentManager.GetChildren(CurrentContent.ID, ContentType.Article).Count = 0 Then
+        If ContentManager.GetChildren(CurrentContent.ID, Model.ContentType.Article).Count = 0 Then
           ctlApplyOn.Visible = False
         End If
 
@@ -64,15 +64,15 @@ Namespace UI.Pages
         Dim litm As ListItem
 
         litm = New ListItem(Resources.incentive.Article,
-                            ContentType.Article.GetHashCode().ToString)
-        If Not ((curTypes And ContentType.Article) = 0) Then
+                            Model.ContentType.Article.GetHashCode().ToString)
+        If Not ((curTypes And Model.ContentType.Article) = 0) Then
           litm.Selected = True
         End If
         Me.chkTemplate.Items.Add(litm)
 
         litm = New ListItem(Resources.incentive.Blog,
-                            ContentType.Blog.GetHashCode().ToString)
-        If Not ((curTypes And ContentType.Blog) = 0) Then
+                            Model.ContentType.Blog.GetHashCode().ToString)
+        If Not ((curTypes And Model.ContentType.Blog) = 0) Then
           litm.Selected = True
         End If
         Me.chkTemplate.Items.Add(litm)
@@ -112,17 +112,17 @@ Namespace UI.Pages
           End If
         Else
           Select Case Byte.Parse(litm.Value)
-            Case ContentType.Article
+            Case Model.ContentType.Article
               If litm.Selected Then
-                objTypes = AddItem(objTypes, ContentType.Article)
+                objTypes = AddItem(objTypes, Model.ContentType.Article)
               Else
-                objTypes = RemoveItem(objTypes, ContentType.Article)
+                objTypes = RemoveItem(objTypes, Model.ContentType.Article)
               End If
-            Case ContentType.Blog
+            Case Model.ContentType.Blog
               If litm.Selected Then
-                objTypes = AddItem(objTypes, ContentType.Blog)
+                objTypes = AddItem(objTypes, Model.ContentType.Blog)
               Else
-                objTypes = RemoveItem(objTypes, ContentType.Blog)
+                objTypes = RemoveItem(objTypes, Model.ContentType.Blog)
               End If
           End Select
         End If 'litm.Value.StartsWith(m_strTemplatePrefix)

@@ -7,6 +7,9 @@ Imports System.Web.UI.WebControls
 
 Imports Sysazo.Incentive.Extensions
 Imports Sysazo.Incentive.Model
+Imports Label = System.Web.UI.WebControls.Label
+Imports TextBox = System.Web.UI.WebControls.TextBox
+Imports ImageButton = System.Web.UI.WebControls.ImageButton
 Imports Sysazo.Incentive.Logic
 Imports Sysazo.Incentive.Web.Helper
 Imports Sysazo.Incentive.Web.Site.Helper
@@ -109,7 +112,7 @@ Partial Public Class EditFeed
             m_blnNewFeed = True
         Else
             CheckPageAccess(AccessMask.Create)
-            ValidatePageRequest(ContentType.FeedPackage)
+            ValidatePageRequest(Model.ContentType.FeedPackage)
 
             ctlForm.Title = Resources.incentive.EditFeedPackage
 

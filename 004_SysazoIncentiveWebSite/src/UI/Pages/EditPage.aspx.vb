@@ -36,7 +36,7 @@ Public Class EditPage
     Protected Overrides Sub OnPreInit(ByVal e As System.EventArgs)
         MyBase.OnPreInit(e)
 
-        If CurrentContent.Type = ContentType.Article Then
+        If CurrentContent.Type = Model.ContentType.Article Then
             With DirectCast(Me.Master, MasterPages.site)
                 .SelectedMenu = "wiki"
                 If CurrentContent.VisibilityState.Equals(Visibility.Visible) Then
@@ -46,7 +46,7 @@ Public Class EditPage
                 End If
                 .HelpID = "editpage"
             End With
-            m_enumCurrentType = ContentType.Article
+            m_enumCurrentType = Model.ContentType.Article
             lnkPublishDate.Visible = False
             btnSaveAndPublish.Visible = False
             btnSaveArticle.Visible = True
@@ -60,7 +60,7 @@ Public Class EditPage
                 End If
                 .HelpID = "editpage"
             End With
-            m_enumCurrentType = ContentType.Post
+            m_enumCurrentType = Model.ContentType.Post
             m_strType = ""
         End If
 
@@ -196,20 +196,20 @@ Public Class EditPage
             End If
         End If
 
-        If CurrentContent.Type = ContentType.Article Then
+        If CurrentContent.Type = Model.ContentType.Article Then
             objPage = GetTopArticle()
             ContentHelper.SetMetaInformation(Me, Nothing, Resources.incentive.WikiCentral, Resources.incentive.Article)
-        ElseIf CurrentContent.Type = ContentType.Blog Then
+        ElseIf CurrentContent.Type = Model.ContentType.Blog Then
             wm.WatermarkText = Resources.incentive.EnterTitlePost
             objPage = CurrentContent
             ContentHelper.SetMetaInformation(Me, Nothing, Resources.incentive.WikiCentral, Resources.incentive.Post)
-        ElseIf Not CurrentContent.Parent Is Nothing AndAlso CurrentContent.Parent.Type = ContentType.Blog Then
+        ElseIf Not CurrentContent.Parent Is Nothing AndAlso CurrentContent.Parent.Type = Model.ContentType.Blog Then
             wm.WatermarkText = Resources.incentive.EnterTitlePost
             ContentHelper.SetMetaInformation(Me, Nothing, Resources.incentive.WikiCentral, Resources.incentive.Post)
             objPage = CurrentContent.Parent
         End If
 
-        If (CurrentContent.Type = ContentType.Blog AndAlso CurrentContent.Parent Is Nothing) OrElse (CurrentContent.Type = ContentType.Post AndAlso CurrentContent.Parent.Parent Is Nothing) Then
+        If (CurrentContent.Type = Model.ContentType.Blog AndAlso CurrentContent.Parent Is Nothing) OrElse (CurrentContent.Type = Model.ContentType.Post AndAlso CurrentContent.Parent.Parent Is Nothing) Then
             ctlBreadCrumb.Title = String.Concat(Resources.incentive.Blog, ":")
         End If
 
@@ -351,7 +351,7 @@ Public Class EditPage
         End Try
 
         If String.IsNullOrEmpty(txtName.Text) OrElse txtName.Text.Equals(wm.WatermarkText) Then
-            If m_enumCurrentType = ContentType.Post Then
+            If m_enumCurrentType = Model.ContentType.Post Then
                 DisplayMessage(Resources.incentive.EnterATitleForTheBlogPosting)
             Else
                 DisplayMessage(Resources.incentive.EnterATitleForTheArticle)
@@ -359,11 +359,11 @@ Public Class EditPage
         ElseIf VerifyTags(arrTags) = False Then
             Return
         Else
-            If m_enumCurrentType = ContentType.Post Then
+            If m_enumCurrentType = Model.ContentType.Post Then
                 objPage = New Post
                 With objPage
                     .ParentID = CurrentContent.ID
-                    .AllowedChildren = ContentType.Comment Or ContentType.Comment
+                    .AllowedChildren = Model.ContentType.Comment Or Model.ContentType.Comment
 
                     .AccessControlList = GetAclForPost(CurrentContent)
                 End With
@@ -436,7 +436,7 @@ Public Class EditPage
         Dim strMessage As String = ""
 
         If String.IsNullOrEmpty(txtName.Text) OrElse txtName.Text.Equals(wm.WatermarkText) Then
-            If m_enumCurrentType = ContentType.Post Then
+            If m_enumCurrentType = Model.ContentType.Post Then
                 DisplayMessage(Resources.incentive.EnterATitleForTheBlogPosting)
             Else
                 DisplayMessage(Resources.incentive.EnterATitleForTheArticle)
@@ -523,7 +523,7 @@ Public Class EditPage
                 End Try
 
                 If CurrentContent.Attributes.ContainsKey("ishiddendraft") Then
-                    If CurrentContent.Type = ContentType.Article Then
+                    If CurrentContent.Type = Model.ContentType.Article Then
                         CurrentContent.Visible = True
                     End If
                     CurrentContent.Attributes.Remove("ishiddendraft")

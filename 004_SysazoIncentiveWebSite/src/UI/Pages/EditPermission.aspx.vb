@@ -18,7 +18,7 @@ Public Class EditPermissionPage
 
         Dim m As MasterPageBase = Master
         ' Setup master
-        If (CurrentContent.Type = ContentType.Article) Then
+        If (CurrentContent.Type = Model.ContentType.Article) Then
             m.SelectedMenu = "wiki"
         Else
             m.SelectedMenu = "blog"
@@ -76,7 +76,7 @@ Public Class EditPermissionPage
 
         If (Not radThisPageAndSubPages.Checked) Then
             ' Set children to apply on mode "None"
-            ContentHelper.SetChildAcl(CurrentContent.ID, ContentType.Article Or ContentType.File, lstAcl, AccessMask.Write)
+            ContentHelper.SetChildAcl(CurrentContent.ID, Model.ContentType.Article Or Model.ContentType.File, lstAcl, AccessMask.Write)
         End If
 
         ' Registered through ScriptManager so the redirect also reaches the browser when the save

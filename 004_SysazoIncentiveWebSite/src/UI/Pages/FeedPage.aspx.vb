@@ -24,7 +24,7 @@ Public Class FeedPage
         MyBase.OnPreInit(e)
 
         Me.ValidatePageRequest()
-        Me.ValidatePageRequest(ContentType.FeedPackage)
+        Me.ValidatePageRequest(Model.ContentType.FeedPackage)
 
         Dim m As MasterPages.site = Me.Master
         m.BodyCssClass = "feed"

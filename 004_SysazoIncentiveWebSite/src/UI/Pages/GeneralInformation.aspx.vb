@@ -34,12 +34,12 @@ Partial Public Class GeneralInformationPage
     Protected Overrides Sub OnInit(ByVal e As EventArgs)
         MyBase.OnInit(e)
 
-        ContentHelper.SetMetaInformation(Me, Nothing, incentive.SystemInformation, Nothing)
+        ContentHelper.SetMetaInformation(Me, Nothing, Resources.incentive.SystemInformation, Nothing)
 
         ' The confirm shows the progress block before the postback starts; btnRebuild_Click
         ' registers a startup script that hides it again when the page comes back.
-        btnRebuild.OnClientClick = String.Format("if(!window.confirm('{0}')) {{ return false; }} else {{ document.getElementById('divProgress').style.display = ''; return true; }};", incentive.RebuildSearchTextQuestion)
-        btnClear.OnClientClick = String.Format("return window.confirm('{0}');", incentive.ClearSearchWordQuestion)
+        btnRebuild.OnClientClick = String.Format("if(!window.confirm('{0}')) {{ return false; }} else {{ document.getElementById('divProgress').style.display = ''; return true; }};", Resources.incentive.RebuildSearchTextQuestion)
+        btnClear.OnClientClick = String.Format("return window.confirm('{0}');", Resources.incentive.ClearSearchWordQuestion)
         btnCancel.OnClientClick = String.Format("window.location.href = '{0}settings';return false;", PathHelper.RootUrl)
 
         ' Set on every request, not only the first load, so these admin controls follow whoever
@@ -67,25 +67,25 @@ Partial Public Class GeneralInformationPage
             ' disabled fields, so the box must be enabled for a new key to be sent.
             chkEditLicense.Attributes.Add("onclick", "document.getElementById('" & txtLicenseKey.ClientID & "').disabled = !this.checked;")
             txtLicenseKey.Text = LicenseManager.Info.Key
-            txtRegisteredTo.Text = String.Format(incentive.RegisteredTo, LicenseManager.Info.Name)
+            txtRegisteredTo.Text = String.Format(Resources.incentive.RegisteredTo, LicenseManager.Info.Name)
             ' For a Date, Nothing is the default value, so a licence without an expiry date gets
             ' no suffix.
             If LicenseManager.Info.Expires <> Nothing Then
-                txtRegisteredTo.Text &= " (" & String.Format(incentive.Expires, LicenseManager.Info.Expires.ToShortDateString) & ")"
+                txtRegisteredTo.Text &= " (" & String.Format(Resources.incentive.Expires, LicenseManager.Info.Expires.ToShortDateString) & ")"
             End If
-            txtNumberOfUsers.Text = String.Format(incentive.NumberOfUsers, LicenseManager.Info.Users)
+            txtNumberOfUsers.Text = String.Format(Resources.incentive.NumberOfUsers, LicenseManager.Info.Users)
             ' Single quotes are escaped because the question sits inside a single-quoted script
             ' string.
-            anchorUpdateLicense.Attributes.Add("onclick", "return window.confirm('" + incentive.UpdateLicenseQuestion.Replace("'", "\'") + "');")
+            anchorUpdateLicense.Attributes.Add("onclick", "return window.confirm('" + Resources.incentive.UpdateLicenseQuestion.Replace("'", "\'") + "');")
 
             ' Counts are filled only on the first load; on postbacks the labels keep their earlier
             ' text from view state.
-            txtNumberOfArticles.Text = String.Format("Articles: {0}", ContentManager.GetCount(Nothing, Nothing, ContentType.Article))
-            txtNumberOfBlogs.Text = String.Format("Blogs: {0}", ContentManager.GetCount(Nothing, Nothing, ContentType.Blog))
-            txtNumberOfPostings.Text = String.Format("Postings: {0}", ContentManager.GetCount(Nothing, Nothing, ContentType.Post))
-            txtNumberOfFiles.Text = String.Format("Files: {0}", ContentManager.GetCount(Nothing, Nothing, ContentType.File))
-            txtNumberOfComments.Text = String.Format("Comments: {0}", ContentManager.GetCount(Nothing, Nothing, ContentType.Comment))
-            txtNumberOfUserCount.Text = String.Format("Users: {0}", ContentManager.GetCount(Nothing, Nothing, ContentType.Profile))
+            txtNumberOfArticles.Text = String.Format("Articles: {0}", ContentManager.GetCount(Nothing, Nothing, Model.ContentType.Article))
+            txtNumberOfBlogs.Text = String.Format("Blogs: {0}", ContentManager.GetCount(Nothing, Nothing, Model.ContentType.Blog))
+            txtNumberOfPostings.Text = String.Format("Postings: {0}", ContentManager.GetCount(Nothing, Nothing, Model.ContentType.Post))
+            txtNumberOfFiles.Text = String.Format("Files: {0}", ContentManager.GetCount(Nothing, Nothing, Model.ContentType.File))
+            txtNumberOfComments.Text = String.Format("Comments: {0}", ContentManager.GetCount(Nothing, Nothing, Model.ContentType.Comment))
+            txtNumberOfUserCount.Text = String.Format("Users: {0}", ContentManager.GetCount(Nothing, Nothing, Model.ContentType.Profile))
         End If
 
     End Sub
@@ -101,9 +101,9 @@ Partial Public Class GeneralInformationPage
         ' An empty result after Update is treated as success; any text is shown as the failure
         ' reason.
         If Not String.IsNullOrEmpty(result) Then
-            Me.DisplayMessage(String.Format(incentive.UpdateLicenseException, result))
+            Me.DisplayMessage(String.Format(Resources.incentive.UpdateLicenseException, result))
         Else
-            Me.DisplayMessage(incentive.LicenseUpdated)
+            Me.DisplayMessage(Resources.incentive.LicenseUpdated)
 
             chkEditLicense.Checked = False
             ' Refreshed here because the licence labels are otherwise set only on the first load.
@@ -117,7 +117,7 @@ Partial Public Class GeneralInformationPage
     Private Sub btnRebuild_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRebuild.Click
         Try
             ContentManager.RebuildSearchText()
-            DisplayMessage(incentive.RebuildSearchTextDone)
+            DisplayMessage(Resources.incentive.RebuildSearchTextDone)
         Catch ex As Exception
             DisplayMessage("An exception occurred while rebuilding the search text. Exception: \n\n: " & ex.Message.Replace("'", "\'"))
             LoggingManager.Log("An exception occurred while rebuilding the search text.", ex)

@@ -28,7 +28,7 @@ Partial Public Class ImportFromAD
     Protected Overrides Sub OnInit(ByVal e As EventArgs)
         MyBase.OnInit(e)
 
-        ContentHelper.SetMetaInformation(Me, Nothing, incentive.ImportUsers, Nothing)
+        ContentHelper.SetMetaInformation(Me, Nothing, Resources.incentive.ImportUsers, Nothing)
 
         btnCancel.HRef = String.Format("{0}settings", PathHelper.RootUrl)
 
@@ -68,7 +68,7 @@ Partial Public Class ImportFromAD
                     Try
                         UserManager.Import(adUser)
                     Catch ex As LicenseException
-                        DisplayMessage(String.Format(incentive.AddUserLicenseException, ex.Usercount.ToString), True)
+                        DisplayMessage(String.Format(Resources.incentive.AddUserLicenseException, ex.Usercount.ToString), True)
                         Exit Sub
                     End Try
                     End If
@@ -92,7 +92,7 @@ Partial Public Class ImportFromAD
 
         ' Example: two new users and three existing ones with sync off give added 2, existing 3,
         ' synced 0.
-        DisplayMessage(String.Format(incentive.NumberOfUsersImported, counterAdded, counterExists, counterSynced), True)
+        DisplayMessage(String.Format(Resources.incentive.NumberOfUsersImported, counterAdded, counterExists, counterSynced), True)
     End Sub
 
     Private Sub btnSearch_Click1(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSearch.Click
@@ -118,7 +118,7 @@ Partial Public Class ImportFromAD
 #Region "Method_"
     Private Sub SearchUsers(ByVal strFilter As String)
         If String.IsNullOrEmpty(strFilter) Then
-            DisplayMessage(incentive.EnterPartOfName, True)
+            DisplayMessage(Resources.incentive.EnterPartOfName, True)
             Return
         End If
 
@@ -142,7 +142,7 @@ Partial Public Class ImportFromAD
             divResult.Visible = False
 
             divResultInfo.Visible = True
-            divResultInfo.InnerHtml = incentive.NoSearchResultFound
+            divResultInfo.InnerHtml = Resources.incentive.NoSearchResultFound
         End If
     End Sub
 

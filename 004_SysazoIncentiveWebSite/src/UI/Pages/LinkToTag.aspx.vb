@@ -2,6 +2,7 @@ Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports Sysazo.Incentive.Model
+Imports Content = Sysazo.Incentive.Model.Content
 Imports Sysazo.Incentive.Logic
 Imports Sysazo.Incentive.Web.Site.UI.Controls
 
@@ -66,9 +67,9 @@ Namespace UI.Pages
         Case 0
           ctrlTagCloud.LoadTags(TagManager.GetTagCloud(m_intID, 50, TagSortOrder.Name))
         Case 1
-          ctrlTagCloud.LoadTags(TagManager.GetTagCloud(intID, 50, TagSortOrder.Name, ContentType.Post))
+          ctrlTagCloud.LoadTags(TagManager.GetTagCloud(intID, 50, TagSortOrder.Name, Model.ContentType.Post))
         Case 2
-          ctrlTagCloud.LoadTags(TagManager.GetTagCloud(intID, 50, TagSortOrder.Name, ContentType.Comment))
+          ctrlTagCloud.LoadTags(TagManager.GetTagCloud(intID, 50, TagSortOrder.Name, Model.ContentType.Comment))
       End Select
     End Sub
 

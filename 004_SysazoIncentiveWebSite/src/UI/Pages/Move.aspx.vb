@@ -6,6 +6,7 @@ Imports Sysazo.Incentive.Web.Site.UI.MasterPages
 Imports Sysazo.Incentive.Web.UI.Managers
 Imports Sysazo.Incentive.Logic
 Imports Sysazo.Incentive.Model
+Imports Content = Sysazo.Incentive.Model.Content
 Imports Sysazo.Incentive.Collections
 Imports Sysazo.Incentive.Extensions
 
@@ -30,10 +31,10 @@ Namespace UI.Pages
         Protected WithEvents lblResetAccess As FormBodyItem
         Protected WithEvents ctlResetAccess As TFSelector
         Protected WithEvents lblSelectDestination As FormBodyItem
-        Protected WithEvents pnlSearch As Panel
+        Protected WithEvents pnlSearch As UI.Controls.Panel
         Protected WithEvents wm As AjaxControlToolkit.TextBoxWatermarkExtender
-        Protected WithEvents txtQuery As TextBox
-        Protected WithEvents btnSearch As ImageButton
+        Protected WithEvents txtQuery As UI.Controls.TextBox
+        Protected WithEvents btnSearch As UI.Controls.ImageButton
         Protected WithEvents hdnHitCount As HiddenField
         Protected WithEvents repResult As UI.Controls.Repeater
         Protected WithEvents divNavigation As HtmlControls.HtmlGenericControl

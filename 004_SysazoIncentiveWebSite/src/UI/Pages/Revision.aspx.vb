@@ -15,7 +15,7 @@ Public Class Revision
         ValidatePageRequest()
 
         With CType(Me.Master, MasterPageBase)
-            If CurrentContent.Type = ContentType.Article Then
+            If CurrentContent.Type = Model.ContentType.Article Then
                 .SelectedMenu = "wiki"
                 .BodyCssClass = "settings wiki"
             Else

@@ -9,6 +9,7 @@ Imports Sysazo.Incentive.Collections
 Imports System
 Imports System.IO
 Imports Sysazo.Incentive.Model
+Imports Content = Sysazo.Incentive.Model.Content
 Imports Sysazo.Incentive.Logic
 Imports Sysazo.Incentive.Web.Helper
 Imports Sysazo.Incentive.Web.UI

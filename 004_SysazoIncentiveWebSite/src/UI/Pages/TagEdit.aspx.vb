@@ -26,8 +26,8 @@ Namespace UI.Pages
 
             CheckPageAccess(AccessMask.Write)
 
-            Dim m As site = CType(Me.Master, site)
-            If CurrentContent.Type = ContentType.Article Then
+            Dim m As MasterPages.site = CType(Me.Master, MasterPages.site)
+            If CurrentContent.Type = Model.ContentType.Article Then
                 m.SelectedMenu = "wiki"
             Else
                 m.SelectedMenu = "blog"
@@ -58,7 +58,7 @@ Namespace UI.Pages
             If cntTop Is Nothing Then Return
 
             Dim strSpace As String
-            If cntTop.Type = ContentType.Post Then
+            If cntTop.Type = Model.ContentType.Post Then
                 strSpace = "blog"
             Else
                 strSpace = "space"

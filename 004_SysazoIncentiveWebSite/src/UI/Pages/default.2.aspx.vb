@@ -64,7 +64,7 @@ Namespace UI.Pages
             ValidatePageRequest()
 
             ''Validate the page. Only the current page will be validated. The rest will be checked per item.
-            ValidatePageRequest(ContentType.Article)
+            ValidatePageRequest(Model.ContentType.Article)
 
             With DirectCast(Master, MasterPages.site)
                 .SelectedMenu = "wiki"
@@ -144,7 +144,7 @@ Namespace UI.Pages
             Dim iBlgPnt As Nullable(Of Integer) = Nothing
 
             ''Check if we can show comments.
-            If SettingsManager.Get("general.allowcomments", "1") = "0" OrElse Not (c.AllowedChildren And ContentType.Comment) = ContentType.Comment Then
+            If SettingsManager.Get("general.allowcomments", "1") = "0" OrElse Not (c.AllowedChildren And Model.ContentType.Comment) = Model.ContentType.Comment Then
                 ctlComments.Visible = False
             ElseIf c.CommentCount > 0 Then
                 commentCount.HRef = String.Format("{0}#comments", c.Url)
@@ -153,14 +153,14 @@ Namespace UI.Pages
             End If
 
             ''Check for files.
-            If Not (CurrentContent.AllowedChildren And ContentType.File) = ContentType.File Then
+            If Not (CurrentContent.AllowedChildren And Model.ContentType.File) = Model.ContentType.File Then
                 ctlFiles.Visible = False
-            ElseIf Not ContentManager.HasAccess(AccessMask.Write, CurrentContent.AccessMask) AndAlso ContentManager.GetCount(Me.CurrentContent.ID, iBlgPnt, ContentType.File) = 0 Then
+            ElseIf Not ContentManager.HasAccess(AccessMask.Write, CurrentContent.AccessMask) AndAlso ContentManager.GetCount(Me.CurrentContent.ID, iBlgPnt, Model.ContentType.File) = 0 Then
                 ctlFiles.Visible = False
             End If
 
             If Not ContentManager.HasAccess(AccessMask.Create, CurrentContent.AccessMask) Then
-                If ContentManager.GetCount(Me.CurrentContent.ID, iBlgPnt, ContentType.Article) = 0 Then
+                If ContentManager.GetCount(Me.CurrentContent.ID, iBlgPnt, Model.ContentType.Article) = 0 Then
                     ctlSubPages.Visible = False
                 End If
             End If
@@ -257,14 +257,14 @@ Namespace UI.Pages
             Dim mnParent As New MenuItem(Resources.incentive.Create)
             mnParent.Items = New Generic.List(Of MenuItem)
 
-            If (Me.CurrentContent.AllowedChildren And ContentType.Article) = ContentType.Article Then
+            If (Me.CurrentContent.AllowedChildren And Model.ContentType.Article) = Model.ContentType.Article Then
                 mnParent.Items.Add(New MenuItem(Nothing, Resources.incentive.CreateArticle, _
                                                 Resources.incentive.AddWikiHelpText, "N", _
                                                 String.Format("{0}pages/editpage.aspx?id={1}&action=add", _
                                                               PathHelper.RootUrl, _
                                                                Me.CurrentContent.slug), Nothing))
             End If
-            If (Me.CurrentContent.AllowedChildren And ContentType.Blog) = ContentType.Blog Then
+            If (Me.CurrentContent.AllowedChildren And Model.ContentType.Blog) = Model.ContentType.Blog Then
                 mnParent.Items.Add(New MenuItem(Nothing, Resources.incentive.AddBlog, _
                                                 Resources.incentive.AddBlogHelpText, _
                                                 "B", _
@@ -367,7 +367,7 @@ Namespace UI.Pages
         Private Sub LoadInformationMenu()
             ''View menu. All users can access this menu.
             ''The child pages of this article.
-            Dim children = ContentManager.GetChildren(CurrentContent.ID, ContentType.Article Or ContentType.Blog)
+            Dim children = ContentManager.GetChildren(CurrentContent.ID, Model.ContentType.Article Or Model.ContentType.Blog)
             Dim strUrl = String.Format("{0}wiki/{1}/info", PathHelper.RootUrl, CurrentContent.Slug)
             Dim mnView As New MenuItem(Nothing, Resources.incentive.View, Nothing, Nothing, strUrl, Nothing)
             mnView.Items = New Generic.List(Of MenuItem)

@@ -4,6 +4,7 @@ Imports Sysazo.Incentive.Collections
 Imports Sysazo.Incentive.Extensions
 Imports Sysazo.Incentive.Logic
 Imports Sysazo.Incentive.Model
+Imports RadioButton = System.Web.UI.WebControls.RadioButton
 Imports Sysazo.Incentive.Web.Helper
 Imports Sysazo.Incentive.Web.Site.Helper
 Imports Sysazo.Incentive.Web.Site.UI.Controls
@@ -16,7 +17,7 @@ Partial Public Class InfoPage
 
     Private m_intLeftSelected As Integer
     Private m_intRightSelected As Integer
-    Private m_objRevisions As IList(Of Revision)
+    Private m_objRevisions As IList(Of Model.Revision)
 
 #End Region
 
@@ -31,7 +32,7 @@ Partial Public Class InfoPage
         ' Master must be a MasterPageBase, or the cast throws. Any content type other than Page is
         ' styled as blog.
         With CType(Master, MasterPageBase)
-            If CurrentContent.Type = ContentType.Article Then
+            If CurrentContent.Type = Model.ContentType.Article Then
                 .SelectedMenu = "wiki"
                 .BodyCssClass = "settings wiki"
             Else
@@ -61,8 +62,8 @@ Partial Public Class InfoPage
                 ShowPublish()
             End If
             txtUniqueName.Text = CurrentContent.Slug
-            chkAllowComments.Checked = ((CurrentContent.AllowedChildren.Value And ContentType.Comment) = ContentType.Comment)
-            chkAllowFiles.Checked = ((CurrentContent.AllowedChildren.Value And ContentType.File) = ContentType.File)
+            chkAllowComments.Checked = ((CurrentContent.AllowedChildren.Value And Model.ContentType.Comment) = Model.ContentType.Comment)
+            chkAllowFiles.Checked = ((CurrentContent.AllowedChildren.Value And Model.ContentType.File) = Model.ContentType.File)
             chkVisible.Checked = CurrentContent.Visible
             ' A missing or empty attribute counts as checked, so these options are on by default.
             chkShowSubPages.Checked = IIf(String.IsNullOrEmpty(CurrentContent.Attributes("incentive.showsubpages")) OrElse CurrentContent.Attributes("incentive.showsubpages") = "1", True, False)
@@ -129,7 +130,7 @@ Partial Public Class InfoPage
 
     Private Sub LoadRevisions()
 
-        Dim objRevisions As IList(Of Revision) = GetRevisions()
+        Dim objRevisions As IList(Of Model.Revision) = GetRevisions()
 
         If objRevisions.Count = 0 Then
             lnkCompare.Visible = False
@@ -140,9 +141,9 @@ Partial Public Class InfoPage
         repRevisions.DataBind()
     End Sub
 
-    Private Function GetRevisions() As IList(Of Revision)
+    Private Function GetRevisions() As IList(Of Model.Revision)
         Dim intRevisions As Integer
-        Dim objRevision As Revision
+        Dim objRevision As Model.Revision
         Dim objItem As Web.Site.Helper.WorkingCopyItem = Nothing
         Dim objHelper As Web.Site.Helper.WorkingCopyHelper
 
@@ -156,7 +157,7 @@ Partial Public Class InfoPage
             intRevisions = m_objRevisions.Count
 
             'insert creation
-            objRevision = New Revision
+            objRevision = New Model.Revision
             With objRevision
                 .Body = CurrentContent.Body
                 .Title = CurrentContent.Title
@@ -179,7 +180,7 @@ Partial Public Class InfoPage
                 objItem = objHelper.Get()
 
                 If objItem IsNot Nothing Then
-                    objRevision = New Revision
+                    objRevision = New Model.Revision
                     With objRevision
                         .Summary = objItem.Description
                         .Body = objItem.Body
@@ -233,20 +234,20 @@ Partial Public Class InfoPage
 
         With objContent
             If chkAllowComments.Checked Then
-                .AllowedChildren = .AllowedChildren Or ContentType.Comment
+                .AllowedChildren = .AllowedChildren Or Model.ContentType.Comment
             Else
                 ' Xor would set the bit if it were clear, so it is applied only after confirming
                 ' the bit is set.
-                If (.AllowedChildren And CType(ContentType.Comment, Byte)) = ContentType.Comment Then
-                    .AllowedChildren = .AllowedChildren Xor ContentType.Comment
+                If (.AllowedChildren And CType(Model.ContentType.Comment, Byte)) = Model.ContentType.Comment Then
+                    .AllowedChildren = .AllowedChildren Xor Model.ContentType.Comment
                 End If
             End If
 
             If chkAllowFiles.Checked Then
-                .AllowedChildren = .AllowedChildren Or ContentType.File
+                .AllowedChildren = .AllowedChildren Or Model.ContentType.File
             Else
-                If (.AllowedChildren And CType(ContentType.File, Byte)) = ContentType.File Then
-                    .AllowedChildren = .AllowedChildren Xor ContentType.File
+                If (.AllowedChildren And CType(Model.ContentType.File, Byte)) = Model.ContentType.File Then
+                    .AllowedChildren = .AllowedChildren Xor Model.ContentType.File
                 End If
             End If
 
@@ -272,10 +273,10 @@ Partial Public Class InfoPage
         objContent.Attributes("incentive.showfunctions") = chkShowFunctions.Checked.GetHashCode.ToString
         ContentManager.SetAttributes(objContent)
 
-        If (objContent.Type = ContentType.Post) Then
+        If (objContent.Type = Model.ContentType.Post) Then
 
             'Give comments the same access rules as their parent containers
-            For Each objChildContent As Global.Sysazo.Incentive.Model.Content In ContentManager.GetChildren(objContent.ID, ContentType.Comment)
+            For Each objChildContent As Global.Sysazo.Incentive.Model.Content In ContentManager.GetChildren(objContent.ID, Model.ContentType.Comment)
                 objChildContent.AllowedChildren = objContent.AllowedChildren
                 ContentManager.Update(objChildContent, False)
             Next
@@ -290,12 +291,12 @@ Partial Public Class InfoPage
 
     Private Sub repRevisions_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.RepeaterItemEventArgs) Handles repRevisions.ItemDataBound
 
-        Dim objRevision As Revision
+        Dim objRevision As Model.Revision
         Dim strComment As String = ""
 
         If e.Item.ItemType = ListItemType.Item OrElse e.Item.ItemType = ListItemType.AlternatingItem Then
 
-            objRevision = CType(e.Item.DataItem, Revision)
+            objRevision = CType(e.Item.DataItem, Model.Revision)
 
             Dim strRevisionLink As String = String.Format("{0}/info/{1}", CurrentContent.Url, objRevision.Version)
             Dim strUserLink As String = String.Format("{0}user/{1}", PathHelper.RootUrl(), objRevision.CreatedBy)

@@ -13,7 +13,7 @@ Public Partial Class _authentication
     End Sub
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim objConfiguration As Configuration = WebConfigurationManager.OpenWebConfiguration("~")
+        Dim objConfiguration As System.Configuration.Configuration = WebConfigurationManager.OpenWebConfiguration("~")
         objAuthentication = DirectCast(objConfiguration.GetSection("system.web/authentication"), AuthenticationSection)
 
         If Not Page.IsPostBack Then
@@ -36,7 +36,7 @@ Public Partial Class _authentication
     End Sub
 
     Private Sub next_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnNext.Click
-        Dim objConfiguration As Configuration = WebConfigurationManager.OpenWebConfiguration("~")
+        Dim objConfiguration As System.Configuration.Configuration = WebConfigurationManager.OpenWebConfiguration("~")
         Dim objAuthentication As AuthenticationSection = DirectCast(objConfiguration.GetSection("system.web/authentication"), AuthenticationSection)
         Dim objAuthorization As AuthorizationSection = DirectCast(objConfiguration.GetSection("system.web/authorization"), AuthorizationSection)
 

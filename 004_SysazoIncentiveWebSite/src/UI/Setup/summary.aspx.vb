@@ -20,7 +20,7 @@ Partial Public Class _summary
 
         ' This runs on postbacks too, and the click handlers below depend on _authentication being
         ' set here.
-        Dim config As Configuration = WebConfigurationManager.OpenWebConfiguration("~")
+        Dim config As System.Configuration.Configuration = WebConfigurationManager.OpenWebConfiguration("~")
         Me._authentication = DirectCast(config.GetSection("system.web/authentication"), AuthenticationSection)
 
         subtitle.InnerText = Resources.incentive.SummarySubtitle
@@ -121,7 +121,7 @@ Partial Public Class _summary
             Dim splitChar() As Char = {CChar("\")}
             ' A missing file or setting key throws here; the error is logged and setup still
             ' completes.
-            Dim config As Configuration = ConfigurationManager.OpenExeConfiguration(Server.MapPath("~/bin/IncentiveJobManager.exe"))
+            Dim config As System.Configuration.Configuration = ConfigurationManager.OpenExeConfiguration(Server.MapPath("~/bin/IncentiveJobManager.exe"))
 
             ' MapPath("~/") ends with a backslash, so "C:\site\" is saved as "C:\site".
             config.AppSettings.Settings("incentivepath").Value = Server.MapPath("~/").TrimEnd(splitChar)
