@@ -10,8 +10,7 @@ Namespace UI.Controls
     ''' a UserPicker (~/controls/userpicker.ascx) that adds users and groups with read access.
     ''' </summary>
     Public Class PermissionEditor
-        Inherits WebControlBase
-        Implements INamingContainer
+        Inherits UserControlBase
 
         Private m_plhItems As PlaceHolder
 

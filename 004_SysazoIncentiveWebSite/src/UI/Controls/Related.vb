@@ -9,17 +9,12 @@ Namespace UI.Controls
     ''' ones only); hidden when there are none.
     ''' </summary>
     Public Class Related
-        Inherits WebControlBase
+        Inherits UserControlBase
 
         Private m_colRelated As New List(Of Content)
 
         Public Property MaxItems() As Integer = 10
 
-        Protected Overrides ReadOnly Property TagKey() As HtmlTextWriterTag
-            Get
-                Return HtmlTextWriterTag.Ul
-            End Get
-        End Property
 
         Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
             MyBase.OnPreRender(e)
@@ -46,15 +41,12 @@ Namespace UI.Controls
             Me.Visible = m_colRelated.Count > 0
         End Sub
 
-        Protected Overrides Sub AddAttributesToRender(ByVal writer As HtmlTextWriter)
-            If String.IsNullOrEmpty(CssClass) Then CssClass = "related"
-            MyBase.AddAttributesToRender(writer)
-        End Sub
-
-        Protected Overrides Sub RenderContents(ByVal writer As HtmlTextWriter)
+        Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
+            writer.Write("<ul class=""related"">")
             For Each objContent As Content In m_colRelated
                 writer.Write("<li class=""{0}""><a href=""{1}"">{2}</a></li>", objContent.Type.ToString().ToLower(), objContent.Url, HttpUtility.HtmlEncode(objContent.Title))
             Next
+            writer.Write("</ul>")
         End Sub
 
     End Class

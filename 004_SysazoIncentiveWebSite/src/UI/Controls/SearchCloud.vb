@@ -10,7 +10,7 @@ Namespace UI.Controls
     ''' A cloud of the most searched terms; each term links to its search.
     ''' </summary>
     Public Class SearchCloud
-        Inherits WebControlBase
+        Inherits UserControlBase
 
         Private m_colTerms As IList(Of Tag)
 
@@ -22,28 +22,18 @@ Namespace UI.Controls
             m_colTerms = ContentManager.GetSearchCloud(Space, ContentID, Days, Count)
         End Sub
 
-        Protected Overrides ReadOnly Property TagKey() As HtmlTextWriterTag
-            Get
-                Return HtmlTextWriterTag.Div
-            End Get
-        End Property
-
-        Protected Overrides Sub AddAttributesToRender(ByVal writer As HtmlTextWriter)
-            If String.IsNullOrEmpty(CssClass) Then CssClass = "tagcloud"
-            MyBase.AddAttributesToRender(writer)
-        End Sub
-
-        Protected Overrides Sub RenderContents(ByVal writer As HtmlTextWriter)
+        Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
+            writer.Write("<div class=""tagcloud"">")
             If m_colTerms Is Nothing OrElse m_colTerms.Count = 0 Then
                 writer.Write(Resources.incentive.NoItemsToDisplay)
-                Return
+            Else
+                For Each objTerm As Tag In m_colTerms
+                    writer.Write("<a href=""{0}search?q={1}"" class=""tag{2}"">{3}</a> ", _
+                                 PathHelper.RootUrl(), HttpUtility.UrlEncode(objTerm.Name), objTerm.Weight, _
+                                 HttpUtility.HtmlEncode(objTerm.Name.Ellipsis(24)))
+                Next
             End If
-
-            For Each objTerm As Tag In m_colTerms
-                writer.Write("<a href=""{0}search?q={1}"" class=""tag{2}"">{3}</a> ", _
-                             PathHelper.RootUrl(), HttpUtility.UrlEncode(objTerm.Name), objTerm.Weight, _
-                             HttpUtility.HtmlEncode(objTerm.Name.Ellipsis(24)))
-            Next
+            writer.Write("</div>")
         End Sub
 
     End Class

@@ -9,8 +9,7 @@ Namespace UI.Controls
     ''' {root}search[/{parent slug}]?q={query}.
     ''' </summary>
     Public Class SearchForm
-        Inherits WebControlBase
-        Implements INamingContainer
+        Inherits UserControlBase
 
         Private m_txtQuery As System.Web.UI.WebControls.TextBox
         Private m_btnSearch As System.Web.UI.WebControls.Button
@@ -42,11 +41,6 @@ Namespace UI.Controls
             End Set
         End Property
 
-        Protected Overrides ReadOnly Property TagKey() As HtmlTextWriterTag
-            Get
-                Return HtmlTextWriterTag.Div
-            End Get
-        End Property
 
         Protected Overrides Sub CreateChildControls()
             m_txtQuery = New System.Web.UI.WebControls.TextBox()
@@ -62,6 +56,12 @@ Namespace UI.Controls
 
             Controls.Add(m_txtQuery)
             Controls.Add(m_btnSearch)
+        End Sub
+
+        Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
+            writer.Write("<div class=""search"">")
+            RenderChildren(writer)
+            writer.Write("</div>")
         End Sub
 
         Private Sub btnSearch_Click(ByVal sender As Object, ByVal e As EventArgs)

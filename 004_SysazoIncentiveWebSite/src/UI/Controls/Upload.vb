@@ -8,7 +8,7 @@ Namespace UI.Controls
     ''' A file input. UploadedFile is the file posted through it, or Nothing when none was chosen.
     ''' </summary>
     Public Class Upload
-        Inherits System.Web.UI.WebControls.WebControl
+        Inherits UserControlBase
 
         ''' <summary>
         ''' Gives the file input the focus when the page loads.
@@ -17,7 +17,7 @@ Namespace UI.Controls
 
         Public ReadOnly Property UploadedFile() As UploadedFile
             Get
-                Dim objFile As HttpPostedFile = Page.Request.Files(Me.UniqueID)
+                Dim objFile As HttpPostedFile = Request.Files(Me.UniqueID)
                 If objFile Is Nothing OrElse String.IsNullOrEmpty(objFile.FileName) Then
                     Return Nothing
                 End If
@@ -25,23 +25,15 @@ Namespace UI.Controls
             End Get
         End Property
 
-        Protected Overrides ReadOnly Property TagKey() As HtmlTextWriterTag
-            Get
-                Return HtmlTextWriterTag.Input
-            End Get
-        End Property
-
-        Protected Overrides Sub AddAttributesToRender(ByVal writer As HtmlTextWriter)
-            writer.AddAttribute(HtmlTextWriterAttribute.Type, "file")
-            writer.AddAttribute(HtmlTextWriterAttribute.Name, Me.UniqueID)
-            MyBase.AddAttributesToRender(writer)
-        End Sub
-
         Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
             MyBase.OnPreRender(e)
             ' A file is only posted by a multipart form.
             If Page.Form IsNot Nothing Then Page.Form.Enctype = "multipart/form-data"
-            If SetFocus Then Page.SetFocus(Me)
+            If SetFocus Then Page.SetFocus(Me.ClientID)
+        End Sub
+
+        Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
+            writer.Write("<input type=""file"" name=""{0}"" id=""{1}"" />", Me.UniqueID, Me.ClientID)
         End Sub
 
     End Class

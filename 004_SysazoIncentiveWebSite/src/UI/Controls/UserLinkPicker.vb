@@ -11,8 +11,7 @@ Namespace UI.Controls
     ''' raises UserClicked with the hit's ID, name and type.
     ''' </summary>
     Public Class UserLinkPicker
-        Inherits WebControlBase
-        Implements INamingContainer
+        Inherits UserControlBase
 
         Public Event UserClicked(ByVal ID As Integer, ByVal Name As String, ByVal Type As AccessType)
 
@@ -34,11 +33,6 @@ Namespace UI.Controls
             End Set
         End Property
 
-        Protected Overrides ReadOnly Property TagKey() As HtmlTextWriterTag
-            Get
-                Return HtmlTextWriterTag.Div
-            End Get
-        End Property
 
         Protected Overrides Sub CreateChildControls()
             m_txtQuery = New System.Web.UI.WebControls.TextBox()
@@ -58,6 +52,12 @@ Namespace UI.Controls
             Controls.Add(m_plhResult)
 
             AddHitLinks()
+        End Sub
+
+        Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
+            writer.Write("<div class=""userlinkpicker"">")
+            RenderChildren(writer)
+            writer.Write("</div>")
         End Sub
 
         Private Sub AddHitLinks()
@@ -84,7 +84,7 @@ Namespace UI.Controls
             Dim colHits As New List(Of String)
 
             If String.IsNullOrEmpty(m_txtQuery.Text.Trim()) Then
-                DisplayMessage(Resources.incentive.EnterPartOfName)
+                DisplayMessage(Resources.incentive.EnterPartOfName, True)
                 Return
             End If
 
@@ -98,10 +98,6 @@ Namespace UI.Controls
         Private Sub lnkHit_Command(ByVal sender As Object, ByVal e As CommandEventArgs)
             Dim arrHit() As String = e.CommandArgument.ToString().Split(New Char() {","c}, 3)
             RaiseEvent UserClicked(Integer.Parse(arrHit(0)), arrHit(2), CType([Enum].Parse(GetType(AccessType), arrHit(1)), AccessType))
-        End Sub
-
-        Private Sub DisplayMessage(ByVal Message As String)
-            If TypeOf Page Is PageBase Then CType(Page, PageBase).DisplayMessage(Message, True)
         End Sub
 
     End Class

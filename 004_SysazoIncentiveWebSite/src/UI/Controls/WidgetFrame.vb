@@ -12,8 +12,7 @@ Namespace UI.Controls
     ''' docks' places are loaded from and saved to the widgets' states.
     ''' </summary>
     Public Class WidgetFrame
-        Inherits WebControlBase
-        Implements INamingContainer
+        Inherits UserControlBase
 
         Private m_strPageName As String
         Private m_objManager As WidgetUIManager
@@ -56,11 +55,6 @@ Namespace UI.Controls
             Return Math.Max(1, Tab.Columns)
         End Function
 
-        Protected Overrides ReadOnly Property TagKey() As HtmlTextWriterTag
-            Get
-                Return HtmlTextWriterTag.Div
-            End Get
-        End Property
 
         ''' <summary>
         ''' The docks are made in Init, so the layout can place them when Init is complete.
@@ -102,6 +96,12 @@ Namespace UI.Controls
                 m_colDocks.Add(objDock.UniqueName)
                 If Not IsReadOnly Then m_objManager.CreateSaveStateTrigger(objDock, objPanel)
             Next
+        End Sub
+
+        Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
+            writer.Write("<div class=""widgetframe"">")
+            RenderChildren(writer)
+            writer.Write("</div>")
         End Sub
 
         Private Sub Layout_LoadDockLayout(ByVal sender As Object, ByVal e As DockLayoutEventArgs)
