@@ -19,6 +19,6 @@ if ! sql -e "select 1" >/dev/null 2>&1; then
 fi
 if [ "${1:-}" = fresh ]; then sql -e "DROP DATABASE IF EXISTS dbo"; fi
 if ! sql -e "use dbo" >/dev/null 2>&1 && [ -f "$schema" ]; then
-  sql -e "CREATE DATABASE dbo"
+  sql -e "CREATE DATABASE dbo CHARACTER SET utf8mb4"
   sql dbo < "$schema"
 fi
