@@ -87,12 +87,20 @@ namespace Sysazo.Incentive.Model
         }
 
         /// <summary>
-        /// The user's profile page, or null when the user has none.
+        /// The user's profile page, or null when the user has none; read once and then kept, so
+        /// that changes made to it (attributes, title) reach UserManager.Update and SetAttributes.
         /// </summary>
         public Profile Profile
         {
-            get { return ContentID.HasValue ? ContentManager.Get(ContentID.Value) as Profile : null; }
+            get
+            {
+                if (profile == null && ContentID.HasValue)
+                    profile = ContentManager.Get(ContentID.Value) as Profile;
+                return profile;
+            }
         }
+
+        private Profile profile;
 
         public IIdentity Identity { get; set; }
 

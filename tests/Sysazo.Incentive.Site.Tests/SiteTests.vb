@@ -1,0 +1,137 @@
+Imports System.IO
+Imports System.Security.Principal
+Imports System.Threading
+Imports System.Web
+Imports Sysazo.Incentive.Logic
+Imports Sysazo.Incentive.Model
+Imports Sysazo.Incentive.Web.Site
+Imports Sysazo.Incentive.Web.Site.Helper
+Imports Sysazo.Incentive.Web.Site.UI.Managers
+
+''' <summary>
+''' The site's classes outside a page request: a web root of their own that holds the settings
+''' files they read, a request context and a signed-in user.
+''' </summary>
+Public Class SiteTests
+
+    Private Shared ReadOnly m_strRoot As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c) & "/"
+
+    ''' <summary>
+    ''' Mono's System.Web puts its own configuration system in place when it starts; outside a
+    ''' hosted site that one finds no application configuration, so the tests' own config file
+    ''' (connection string, incentive section) is put back in charge.
+    ''' </summary>
+    Shared Sub New()
+        Dim objField As Reflection.FieldInfo = GetType(System.Configuration.ConfigurationManager).GetField("configSystem", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic)
+        Dim objConfigSystem As Object = objField.GetValue(Nothing)
+        Dim objCache As Caching.Cache = HttpRuntime.Cache
+        objField.SetValue(Nothing, objConfigSystem)
+    End Sub
+
+    Public Sub New()
+        Directory.CreateDirectory(m_strRoot & "App_Data/settings")
+        AppDomain.CurrentDomain.SetData(".appPath", m_strRoot)
+        AppDomain.CurrentDomain.SetData(".appVPath", "/")
+        HttpContext.Current = New HttpContext(New Hosting.SimpleWorkerRequest("default.aspx", "", New StringWriter()))
+        For Each strKey As String In New String() {"incentivepolicies", "incentivetemplates", "incentivecustompage", "usercache"}
+            HttpRuntime.Cache.Remove(strKey)
+        Next
+        Thread.CurrentThread.CurrentUICulture = System.Globalization.CultureInfo.GetCultureInfo("en-US")
+        SignIn(New User With {.ID = 7001, .Name = "Ann", .Username = "ann", .Groups = New List(Of UserGroup)})
+    End Sub
+
+    ''' <summary>
+    ''' Written under the same name the site reads (web root &amp; "App_Data\settings\...").
+    ''' </summary>
+    Private Shared Sub WriteSettingsFile(ByVal Name As String, ByVal Xml As String)
+        System.IO.File.WriteAllText(m_strRoot & "App_Data\settings\" & Name, Xml)
+    End Sub
+
+    Private Shared Sub SignIn(ByVal User As User)
+        User.Identity = New GenericIdentity(User.Username)
+        HttpContext.Current.User = User
+    End Sub
+
+    <Fact>
+    Public Sub PolicyManager_GrantsDefaultPoliciesAndThoseOfTheUsersGroups()
+        WriteSettingsFile("policies.xml", "<policies>" &
+            "<policy id=""wiki"" enable=""1"" default=""1""><name lang=""en"" description=""Use the wiki"">Wiki</name></policy>" &
+            "<policy id=""feeds"" enable=""1""><name lang=""en"" description=""Read feeds"">Feeds</name></policy>" &
+            "<policy id=""blog"" enable=""0"" default=""1""><name lang=""en"" description=""Blog"">Blog</name></policy>" &
+            "</policies>")
+        SignIn(New User With {.ID = 7001, .Username = "ann", .Groups = New List(Of UserGroup) From {New UserGroup With {.ID = 7002}}})
+        SettingsManager.Insert("policy.usergroup.7002", "feeds")
+
+        Dim objManager As New PolicyManager()
+
+        Assert.True(objManager.HasPolicy("wiki"))
+        Assert.True(objManager.HasPolicy("feeds"))
+        Assert.False(objManager.HasPolicy("blog"))
+        Assert.Equal("Use the wiki", objManager.GetDescription("wiki"))
+    End Sub
+
+    <Fact>
+    Public Sub BlogTemplateManager_TakesTheBlogsTemplateOrFallsBackToTheDefault()
+        WriteSettingsFile("blogtemplates.xml", "<templates>" &
+            "<item id=""plain"" enabled=""1"" default=""1""><name lang=""en"" description=""Plain"">Plain</name></item>" &
+            "<item id=""dark"" enabled=""1""><name lang=""en"" description=""Dark colours"">Dark</name></item>" &
+            "<item id=""old"" enabled=""0""><name lang=""en"" description=""Old"">Old</name></item>" &
+            "</templates>")
+        Dim objManager As New BlogTemplateManager()
+        Dim objBlog As New Blog()
+
+        objBlog.Attributes("blog.template") = "dark"
+        Assert.Equal("dark", objManager.GetTemplate(objBlog).ID)
+        objBlog.Attributes("blog.template") = "old"
+        Assert.Equal("plain", objManager.GetTemplate(objBlog).ID)
+        Assert.Equal("Dark", objManager.GetName("dark"))
+    End Sub
+
+    <Fact>
+    Public Sub CustomPageManager_OffersTheTemplatesTheContentAllows()
+        WriteSettingsFile("custompage.xml", "<pages>" &
+            "<page id=""person"" enable=""1"" control=""person.ascx"" type=""wiki""><name lang=""en"" description=""A person"">Person</name></page>" &
+            "<page id=""project"" enable=""1"" control=""project.ascx"" type=""wiki""><name lang=""en"" description=""A project"">Project</name></page>" &
+            "<page id=""off"" enable=""0"" control=""off.ascx""><name lang=""en"">Off</name></page>" &
+            "</pages>")
+        Dim objManager As New CustomPageManager()
+        Dim objArticle As New Article With {.AllowedTemplates = New List(Of String) From {"project", "off"}}
+
+        Dim colTemplates As IList(Of CustomPageManager.CustomPageDefinitionItem) = objManager.GetTemplates(objArticle)
+
+        Assert.Equal(1, colTemplates.Count)
+        Assert.Equal("project.ascx", colTemplates(0).Control)
+        Assert.Equal("Person", objManager.GetName("person"))
+    End Sub
+
+    <Fact>
+    Public Sub PageHelper_WritesDatesAndBylinesRelativeToNow()
+        Dim objHelper As New PageHelper(Nothing)
+
+        Assert.Equal("5 minutes ago", objHelper.GetDateLine(Date.UtcNow.AddMinutes(-5)))
+        Assert.Equal("Yesterday", objHelper.GetDateLine(Date.UtcNow.AddDays(-1)))
+        Dim objArticle As New Article With {.CreatedBy = -1, .CreatedName = "Bo", .Created = Date.UtcNow.AddMinutes(-1)}
+        Assert.Equal("by Bo 1 minute ago", objHelper.GetByline(objArticle, ChangeItemType.CreatedBy))
+    End Sub
+
+    <Fact>
+    Public Sub WorkingCopyHelper_KeepsADraftInTheUsersProfileUntilRemoved()
+        ' An administrator (who reads every item) with a profile made as UserManager makes one.
+        Dim objUser As New User With {.ID = 7003, .Name = "Cy", .Username = "cy", .IsAdmin = True, .Groups = New List(Of UserGroup)}
+        SignIn(objUser)
+        Dim objProfile As New Profile With {.Title = "Cy", .Visible = True, .AllowedChildren = ContentType.Comment Or ContentType.File Or ContentType.Article}
+        ContentManager.Insert(objProfile, False)
+        objUser.ContentID = objProfile.ID
+        Dim objPage As New Article With {.ID = 7004, .Body = "<p>old</p>"}
+        Dim objHelper As New WorkingCopyHelper(objPage, objUser)
+
+        objHelper.Save(New WorkingCopyItem("Page", "a change", "<p>new</p>", "1"), False)
+
+        Dim objDraft As WorkingCopyItem = objHelper.Get()
+        Assert.Equal("<p>new</p>", objDraft.Body)
+        Assert.Equal("a change", objDraft.Description)
+        objHelper.Remove()
+        Assert.Null(objHelper.Get())
+    End Sub
+
+End Class
