@@ -357,12 +357,18 @@ namespace Microsoft.Practices.EnterpriseLibrary.Data
             return sb.ToString();
         }
 
+        static readonly HashSet<string> reserved = new HashSet<string>(("RECURSIVE ROWS RANGE OVER READ WRITE KEYS LIMIT INTERVAL DIV MOD XOR REGEXP RLIKE "
+            + "LONG LEAVE LOOP REPEAT SHOW SIGNAL SPATIAL USAGE ZEROFILL LINES CHANGE DUAL FORCE IGNORE KILL LEADING RELEASE RENAME "
+            + "REPLACE REQUIRE SCHEMAS SENSITIVE SEPARATOR STARTING UNDO UNLOCK UNSIGNED").Split(' '), StringComparer.OrdinalIgnoreCase);
+
         static string Token(TSqlParserToken t)
         {
             if (t.TokenType == TSqlTokenType.SingleLineComment || t.TokenType == TSqlTokenType.MultilineComment) return " ";
             // #temp names: the name keeps its '#', quoted.
             if (t.Text.StartsWith("#")) return "`" + t.Text + "`";
             if (t.Text.StartsWith("[#")) return "`" + t.Text.Substring(1, t.Text.Length - 2) + "`";
+            // Names that MariaDB reserves and T-SQL does not are quoted.
+            if (t.TokenType == TSqlTokenType.Identifier && reserved.Contains(t.Text)) return "`" + t.Text + "`";
             return t.Text;
         }
 

@@ -236,10 +236,10 @@ CREATE TABLE `FeedStatus` (
 ) DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `FeedPackageFeed` (
-  `ID` INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
   `ContentID` INT NOT NULL,
   `FeedID` INT NOT NULL,
-  `Filter` TEXT NULL
+  `Filter` TEXT NULL,
+  PRIMARY KEY (`ContentID`, `FeedID`)
 ) DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `Setting` (
