@@ -6,9 +6,9 @@
         <incentive:TextBox ID="txtExact" runat="server"></incentive:TextBox>
         <incentive:TextBox ID="txtOr" runat="server"></incentive:TextBox>
         <incentive:TextBox ID="txtExclude" runat="server"></incentive:TextBox>
-        <incentive:DropDownList ID="drpDate" runat="server"></incentive:DropDownList>
-        <asp:RadioButtonList ID="radType" runat="server"></asp:RadioButtonList>
-        <asp:CheckBoxList ID="chkFilter" runat="server"></asp:CheckBoxList>
+        <incentive:DropDownList ID="drpDate" runat="server"><asp:ListItem Value="">All</asp:ListItem></incentive:DropDownList>
+        <asp:RadioButtonList ID="radType" runat="server" AutoPostBack="true"><asp:ListItem Value="">All</asp:ListItem><asp:ListItem Value="/wiki">Article</asp:ListItem><asp:ListItem Value="/blog">Blog</asp:ListItem><asp:ListItem Value="/file">Files</asp:ListItem></asp:RadioButtonList>
+        <asp:CheckBoxList ID="chkFilter" runat="server"><asp:ListItem Value="articles">Article</asp:ListItem><asp:ListItem Value="blogs">Blog</asp:ListItem><asp:ListItem Value="posts">Post</asp:ListItem><asp:ListItem Value="comments">Comments</asp:ListItem><asp:ListItem Value="files">Files</asp:ListItem><asp:ListItem Value="users">Users</asp:ListItem></asp:CheckBoxList>
         <asp:Button ID="btnSearchHidden" runat="server" Text="<%$ Resources:incentive, Search %>"></asp:Button>
         <incentive:Button ID="btnSearch" runat="server" Text="<%$ Resources:incentive, Search %>"></incentive:Button>
         <incentive:Anchor ID="btnCancel" runat="server"><asp:Literal runat="server" Text="<%$ Resources:incentive, Cancel %>" /></incentive:Anchor>

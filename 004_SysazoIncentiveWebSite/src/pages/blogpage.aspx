@@ -3,7 +3,7 @@
     <div id="divHeader" runat="server"></div>
     <asp:Localize ID="locH2" runat="server"></asp:Localize>
     <a id="ancRssRecent" runat="server"></a>
-    <incentive:Repeater ID="repPostings" runat="server"></incentive:Repeater>
+    <incentive:Repeater ID="repPostings" runat="server"><ItemTemplate><div><h2><a id="anchorHeading" runat="server"></a></h2><asp:PlaceHolder ID="divByline" runat="server" /><asp:Literal ID="litDesc" runat="server" /><uc:Likes ID="ctlLikes" runat="server" /><a id="anchorCount" runat="server"></a><uc:TagView ID="ctlTags" runat="server" /></div></ItemTemplate></incentive:Repeater>
     <asp:HiddenField ID="hdnHitCount" runat="server"></asp:HiddenField>
     <p id="pStatus" runat="server"></p>
     <a id="anchorPrevious" runat="server"></a>

@@ -11,23 +11,23 @@
             <asp:Localize ID="locAvatar" runat="server"></asp:Localize>
             <uc:Upload ID="ctlUpload" runat="server"></uc:Upload>
             <uc:Slider ID="ctlPostings" runat="server"></uc:Slider>
-            <asp:RadioButtonList ID="radIngress" runat="server"></asp:RadioButtonList>
+            <asp:RadioButtonList ID="radIngress" runat="server"><asp:ListItem Value="250">250</asp:ListItem><asp:ListItem Value="500">500</asp:ListItem><asp:ListItem Value="1000">1000</asp:ListItem></asp:RadioButtonList>
         </incentive:FormBodyItem>
         <incentive:FormBodyItem ID="lblAuthor" runat="server">
-            <asp:RadioButtonList ID="radAuthor" runat="server"></asp:RadioButtonList>
+            <asp:RadioButtonList ID="radAuthor" runat="server" AutoPostBack="true"><asp:ListItem Text="<%$ Resources:incentive, MeString %>" Value="<%$ Resources:incentive, MeString %>" /><asp:ListItem Value=""></asp:ListItem></asp:RadioButtonList>
             <asp:LinkButton ID="lnkEditOwner" runat="server"></asp:LinkButton>
             <div id="divSelectOwner" runat="server"></div>
             <uc:UserLinkPicker ID="ctlOwner" runat="server"></uc:UserLinkPicker>
         </incentive:FormBodyItem>
         <incentive:FormBodyItem ID="lblCoAuthor" runat="server">
-            <asp:RadioButtonList ID="radWriters" runat="server"></asp:RadioButtonList>
-            <incentive:Repeater ID="rptWriters" runat="server"></incentive:Repeater>
+            <asp:RadioButtonList ID="radWriters" runat="server" AutoPostBack="true"><asp:ListItem Text="<%$ Resources:incentive, Everyone %>" Value="<%$ Resources:incentive, Everyone %>" /><asp:ListItem Text="<%$ Resources:incentive, MeString %>" Value="<%$ Resources:incentive, MeString %>" /><asp:ListItem Text="<%$ Resources:incentive, ChooseWriters %>" Value="<%$ Resources:incentive, ChooseWriters %>" /></asp:RadioButtonList>
+            <incentive:Repeater ID="rptWriters" runat="server"><ItemTemplate><span id="spanName" runat="server"></span> <asp:LinkButton ID="lnkRemove" runat="server" OnCommand="lnkRemove_Command">x</asp:LinkButton></ItemTemplate></incentive:Repeater>
             <div id="divSelectWriters" runat="server"></div>
             <uc:UserLinkPicker ID="ctlWriters" runat="server"></uc:UserLinkPicker>
         </incentive:FormBodyItem>
         <incentive:FormBodyItem ID="lblReaders" runat="server">
-            <asp:RadioButtonList ID="radReaders" runat="server"></asp:RadioButtonList>
-            <incentive:Repeater ID="rptReaders" runat="server"></incentive:Repeater>
+            <asp:RadioButtonList ID="radReaders" runat="server" AutoPostBack="true"><asp:ListItem Text="<%$ Resources:incentive, All %>" Value="<%$ Resources:incentive, All %>" /><asp:ListItem Text="<%$ Resources:incentive, MeString %>" Value="<%$ Resources:incentive, MeString %>" /><asp:ListItem Text="<%$ Resources:incentive, ChooseReaders %>" Value="<%$ Resources:incentive, ChooseReaders %>" /></asp:RadioButtonList>
+            <incentive:Repeater ID="rptReaders" runat="server"><ItemTemplate><span id="spanName" runat="server"></span> <asp:LinkButton ID="lnkRemove" runat="server" OnCommand="lnkRemoveReader_Command">x</asp:LinkButton></ItemTemplate></incentive:Repeater>
             <div id="divSelectReaders" runat="server"></div>
             <uc:UserLinkPicker ID="ctlReaders" runat="server"></uc:UserLinkPicker>
         </incentive:FormBodyItem>

@@ -7,7 +7,7 @@
             <incentive:TextBox ID="txtFilter" runat="server"></incentive:TextBox>
             <asp:LinkButton ID="btnSearch" runat="server" Text="<%$ Resources:incentive, Search %>"></asp:LinkButton>
             <div id="divResult" runat="server"></div>
-            <incentive:Repeater ID="repList" runat="server"></incentive:Repeater>
+            <incentive:Repeater ID="repList" runat="server"><ItemTemplate><div><asp:LinkButton ID="lnkFeed" runat="server" OnClick="lnkFeed_Click" CommandArgument='<%# Eval("ID") %>' Text='<%# Eval("Title") %>' /> <%# Eval("FeedUrl") %></div></ItemTemplate></incentive:Repeater>
             <asp:LinkButton ID="lnkFeedPrev" runat="server"></asp:LinkButton>
             <asp:LinkButton ID="lnkFeedNext" runat="server"></asp:LinkButton>
             <div id="divResultInfo" runat="server"></div>
@@ -25,7 +25,7 @@
             <incentive:TFSelector ID="chkEnabled" runat="server"></incentive:TFSelector>
         </incentive:FormBodyItem>
         <incentive:FormBodyItem ID="lblFeedStatus" runat="server">
-            <asp:Repeater ID="repStatus" runat="server"></asp:Repeater>
+            <asp:Repeater ID="repStatus" runat="server"><ItemTemplate><div><%# Eval("Updated") %> <%# Eval("Message") %></div></ItemTemplate></asp:Repeater>
             <div id="divStatusInfo" runat="server"></div>
             <asp:LinkButton ID="lnkPrev" runat="server"></asp:LinkButton>
             <asp:LinkButton ID="lnkNext" runat="server"></asp:LinkButton>

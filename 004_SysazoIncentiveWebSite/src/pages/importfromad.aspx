@@ -9,7 +9,7 @@
         </incentive:FormBodyItem>
         <incentive:FormBodyItem ID="lblSearchResult" runat="server">
             <div id="divResult" runat="server"></div>
-            <asp:Repeater ID="repUsers" runat="server"></asp:Repeater>
+            <asp:Repeater ID="repUsers" runat="server"><ItemTemplate><div><input type="checkbox" name="chkUserName" value='<%# Eval("Username") %>' /> <%# Eval("Name") %> (<%# Eval("Username") %>)</div></ItemTemplate></asp:Repeater>
             <div id="divResultInfo" runat="server"></div>
         </incentive:FormBodyItem>
         <incentive:Button ID="btnImport" runat="server" Text="<%$ Resources:incentive, ImportUsers %>"></incentive:Button>

@@ -27,7 +27,7 @@
         <incentive:FormBodyItem ID="lblRevisions" runat="server">
             <p id="pNoRevisions" runat="server"></p>
             <asp:LinkButton ID="lnkCompare" runat="server"></asp:LinkButton>
-            <asp:Repeater ID="repRevisions" runat="server"></asp:Repeater>
+            <asp:Repeater ID="repRevisions" runat="server"><ItemTemplate><div><incentive:RadioButton ID="radLeft" runat="server" OnCheckedChanged="radLeft_CheckedChanged" /><incentive:RadioButton ID="radRight" runat="server" OnCheckedChanged="radRight_CheckedChanged" /> <asp:Literal ID="litRevision" runat="server" /></div></ItemTemplate></asp:Repeater>
             <asp:HiddenField ID="hdnLeft" runat="server"></asp:HiddenField>
             <asp:HiddenField ID="hdnRight" runat="server"></asp:HiddenField>
         </incentive:FormBodyItem>

@@ -9,10 +9,10 @@
 <form id="form1" runat="server">
     <asp:ScriptManager ID="ctlSM" runat="server"></asp:ScriptManager>
     <asp:UpdatePanel ID="ctlUpd1" runat="server" UpdateMode="Conditional"><ContentTemplate></ContentTemplate></asp:UpdatePanel>
-    <incentive:Repeater ID="repWidgets" runat="server"></incentive:Repeater>
+    <incentive:Repeater ID="repWidgets" runat="server"><ItemTemplate><li><a id="anchorItem" runat="server"></a></li></ItemTemplate></incentive:Repeater>
     <li id="liNoResult" runat="server"></li>
-    <asp:LinkButton ID="lnkPrevious" runat="server"></asp:LinkButton>
-    <asp:LinkButton ID="lnkNext" runat="server"></asp:LinkButton>
+    <asp:LinkButton ID="lnkPrevious" runat="server" OnClick="Navigate_OnClick"></asp:LinkButton>
+    <asp:LinkButton ID="lnkNext" runat="server" OnClick="Navigate_OnClick"></asp:LinkButton>
 </form>
 </body>
 </html>

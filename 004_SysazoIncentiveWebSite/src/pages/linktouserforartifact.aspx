@@ -12,10 +12,10 @@
     <asp:Panel ID="pnlSearch" runat="server"></asp:Panel>
     <incentive:TextBox ID="txtQuery" runat="server"></incentive:TextBox>
     <asp:LinkButton ID="lnkSearch" runat="server" Text="<%$ Resources:incentive, Search %>"></asp:LinkButton>
-    <incentive:Repeater ID="repItems" runat="server"></incentive:Repeater>
+    <incentive:Repeater ID="repItems" runat="server"><ItemTemplate><li><a id="anchorItem" runat="server"></a></li></ItemTemplate></incentive:Repeater>
     <li id="liNoResult" runat="server"></li>
-    <asp:LinkButton ID="lnkPrevious" runat="server"></asp:LinkButton>
-    <asp:LinkButton ID="lnkNext" runat="server"></asp:LinkButton>
+    <asp:LinkButton ID="lnkPrevious" runat="server" OnClick="Navigate_OnClick"></asp:LinkButton>
+    <asp:LinkButton ID="lnkNext" runat="server" OnClick="Navigate_OnClick"></asp:LinkButton>
 </form>
 </body>
 </html>

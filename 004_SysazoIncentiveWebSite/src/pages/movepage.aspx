@@ -3,8 +3,8 @@
     <incentive:FormBody ID="ctlForm" runat="server">
         <asp:UpdatePanel ID="ctlUpd1" runat="server" UpdateMode="Conditional"><ContentTemplate></ContentTemplate></asp:UpdatePanel>
         <incentive:FormBodyItem ID="lblAction" runat="server">
-            <incentive:RadioButton ID="radMove" runat="server"></incentive:RadioButton>
-            <incentive:RadioButton ID="radCopy" runat="server"></incentive:RadioButton>
+            <incentive:RadioButton ID="radMove" runat="server" GroupName="action" AutoPostBack="true" OnCheckedChanged="MoveOrCopy_CheckedChanged"></incentive:RadioButton>
+            <incentive:RadioButton ID="radCopy" runat="server" GroupName="action" AutoPostBack="true" OnCheckedChanged="MoveOrCopy_CheckedChanged"></incentive:RadioButton>
         </incentive:FormBodyItem>
         <incentive:FormBodyItem ID="lblCopySubPages" runat="server">
             <incentive:TFSelector ID="ctlCopySubPages" runat="server"></incentive:TFSelector>
@@ -18,10 +18,10 @@
             <incentive:TextBox ID="txtQuery" runat="server"></incentive:TextBox>
             <incentive:ImageButton ID="btnSearch" runat="server"></incentive:ImageButton>
             <asp:HiddenField ID="hdnHitCount" runat="server"></asp:HiddenField>
-            <incentive:Repeater ID="repResult" runat="server"></incentive:Repeater>
+            <incentive:Repeater ID="repResult" runat="server"><ItemTemplate><span id="spanRadio" runat="server"></span></ItemTemplate></incentive:Repeater>
             <div id="divNavigation" runat="server"></div>
-            <asp:LinkButton ID="lnkPrevious" runat="server"></asp:LinkButton>
-            <asp:LinkButton ID="lnkNext" runat="server"></asp:LinkButton>
+            <asp:LinkButton ID="lnkPrevious" runat="server" OnClick="Navigate_OnClick"></asp:LinkButton>
+            <asp:LinkButton ID="lnkNext" runat="server" OnClick="Navigate_OnClick"></asp:LinkButton>
         </incentive:FormBodyItem>
         <incentive:Button ID="btnSave" runat="server" Text="<%$ Resources:incentive, Save %>"></incentive:Button>
         <incentive:Anchor ID="lnkCancel" runat="server"><asp:Literal runat="server" Text="<%$ Resources:incentive, Cancel %>" /></incentive:Anchor>

@@ -3,7 +3,7 @@
     <asp:UpdatePanel ID="ctlUpd1" runat="server" UpdateMode="Conditional"><ContentTemplate></ContentTemplate></asp:UpdatePanel>
     <incentive:FormBody ID="ctlForm" runat="server">
         <incentive:FormBodyItem ID="lblUserGroups" runat="server">
-            <incentive:ListBox ID="lstUserGroups" runat="server"></incentive:ListBox>
+            <incentive:ListBox ID="lstUserGroups" runat="server" AutoPostBack="true"></incentive:ListBox>
             <asp:LinkButton ID="btnAdd" runat="server"></asp:LinkButton>
             <asp:LinkButton ID="btnRemove" runat="server"></asp:LinkButton>
         </incentive:FormBodyItem>

@@ -4,7 +4,7 @@
         <asp:UpdatePanel ID="ctlUpdate" runat="server" UpdateMode="Conditional"><ContentTemplate></ContentTemplate></asp:UpdatePanel>
         <div id="divStatus" runat="server"></div>
         <div id="divResult" runat="server"></div>
-        <incentive:Repeater ID="repList" runat="server"></incentive:Repeater>
+        <incentive:Repeater ID="repList" runat="server"><HeaderTemplate><table></HeaderTemplate><ItemTemplate><tr><td><incentive:CheckBox ID="chkItem" runat="server" OnCheckedChanged="chkItem_CheckedChanged" /></td><td id="tdText" runat="server"></td></tr></ItemTemplate><FooterTemplate></table></FooterTemplate></incentive:Repeater>
         <asp:HiddenField ID="hdnHitCounter" runat="server"></asp:HiddenField>
         <uc:NavigationPanel ID="ctlNavPanel" runat="server"></uc:NavigationPanel>
         <incentive:Button ID="btnCancel" runat="server" Text="<%$ Resources:incentive, Cancel %>"></incentive:Button>

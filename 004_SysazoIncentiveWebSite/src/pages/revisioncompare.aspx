@@ -2,7 +2,7 @@
 <asp:Content ContentPlaceHolderID="ctlTopPH" runat="server">
     <incentive:FormBody ID="ctlForm" runat="server">
         <asp:Literal ID="litLeftInfo" runat="server"></asp:Literal>
-        <asp:LinkButton ID="lnkRevertLeft" runat="server"></asp:LinkButton>
+        <asp:LinkButton ID="lnkRevertLeft" runat="server" OnCommand="lnkRevert_Command"></asp:LinkButton>
         <asp:Literal ID="lblLeftCreatedDate" runat="server"></asp:Literal>
         <asp:Literal ID="lblLeftCreatedby" runat="server"></asp:Literal>
         <table><tr id="trLeftCD" runat="server"><td></td></tr></table>
@@ -12,7 +12,7 @@
             <asp:Label ID="lblLeftSummary" runat="server"></asp:Label>
             <asp:Label ID="lblLeftBody" runat="server"></asp:Label>
             <asp:Literal ID="litRightInfo" runat="server"></asp:Literal>
-            <asp:LinkButton ID="lnkRevertRight" runat="server"></asp:LinkButton>
+            <asp:LinkButton ID="lnkRevertRight" runat="server" OnCommand="lnkRevert_Command"></asp:LinkButton>
             <asp:Literal ID="lblRightCreatedDate" runat="server"></asp:Literal>
             <asp:Literal ID="lblRightCreatedby" runat="server"></asp:Literal>
             <table><tr id="trRightCD" runat="server"><td></td></tr></table>

@@ -4,11 +4,11 @@
     <ajax:TextBoxWatermarkExtender ID="wm" runat="server" TargetControlID="txtQueryResult"></ajax:TextBoxWatermarkExtender>
     <asp:TextBox ID="txtQueryResult" runat="server"></asp:TextBox>
     <asp:ImageButton ID="btnSearchResult" runat="server"></asp:ImageButton>
-    <asp:RadioButton ID="radAll" runat="server"></asp:RadioButton>
-    <asp:RadioButton ID="radWiki" runat="server"></asp:RadioButton>
-    <asp:RadioButton ID="radBlog" runat="server"></asp:RadioButton>
-    <asp:RadioButton ID="radFiles" runat="server"></asp:RadioButton>
-    <asp:RadioButton ID="radParent" runat="server"></asp:RadioButton>
+    <asp:RadioButton ID="radAll" runat="server" GroupName="filter" AutoPostBack="true" OnCheckedChanged="radFilter_CheckedChanged"></asp:RadioButton>
+    <asp:RadioButton ID="radWiki" runat="server" GroupName="filter" AutoPostBack="true" OnCheckedChanged="radFilter_CheckedChanged"></asp:RadioButton>
+    <asp:RadioButton ID="radBlog" runat="server" GroupName="filter" AutoPostBack="true" OnCheckedChanged="radFilter_CheckedChanged"></asp:RadioButton>
+    <asp:RadioButton ID="radFiles" runat="server" GroupName="filter" AutoPostBack="true" OnCheckedChanged="radFilter_CheckedChanged"></asp:RadioButton>
+    <asp:RadioButton ID="radParent" runat="server" GroupName="filter" AutoPostBack="true" OnCheckedChanged="radFilter_CheckedChanged"></asp:RadioButton>
     <span id="lblTagTitle" runat="server"></span>
     <uc:TagCloud ID="ctrlTag" runat="server"></uc:TagCloud>
     <div id="divFilter" runat="server"></div>
@@ -29,8 +29,8 @@
     <a id="anchorRSS" runat="server"></a>
     <div id="indexfiles" runat="server"></div>
     <div id="externalindexfiles" runat="server"></div>
-    <incentive:Repeater ID="repResult" runat="server"></incentive:Repeater>
-    <incentive:Repeater ID="repExternalIndex" runat="server"></incentive:Repeater>
+    <incentive:Repeater ID="repResult" runat="server"><HeaderTemplate><dl></HeaderTemplate><ItemTemplate><dt id="repDT" runat="server"><a id="repAnchor" runat="server"></a></dt><dd><asp:Literal ID="text" runat="server" /><div id="related" runat="server"></div></dd></ItemTemplate><FooterTemplate></dl></FooterTemplate></incentive:Repeater>
+    <incentive:Repeater ID="repExternalIndex" runat="server"><HeaderTemplate><dl></HeaderTemplate><ItemTemplate><dt id="repDT" runat="server"><a id="repAnchor" runat="server"></a></dt></ItemTemplate><FooterTemplate></dl></FooterTemplate></incentive:Repeater>
     <p id="pNotFound" runat="server"></p>
     <p id="pCreateNew" runat="server"></p>
     <a id="btm10" runat="server"></a>

@@ -7,7 +7,7 @@
         </incentive:FormBodyItem>
         <incentive:FormBodyItem ID="lblTagCloud" runat="server">
             <div id="divTagInfo" runat="server"></div>
-            <asp:Repeater ID="repTags" runat="server"></asp:Repeater>
+            <asp:Repeater ID="repTags" runat="server"><ItemTemplate><asp:LinkButton ID="lnkTag" runat="server" OnClick="lnkTagCloud_Click" /> </ItemTemplate></asp:Repeater>
         </incentive:FormBodyItem>
         <incentive:Button ID="btnSave" runat="server" Text="<%$ Resources:incentive, Save %>"></incentive:Button>
         <incentive:Anchor ID="lnkCancel" runat="server"><asp:Literal runat="server" Text="<%$ Resources:incentive, Cancel %>" /></incentive:Anchor>

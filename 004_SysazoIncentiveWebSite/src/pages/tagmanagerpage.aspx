@@ -10,7 +10,7 @@
             <asp:UpdatePanel ID="ctlUpd1" runat="server" UpdateMode="Conditional"><ContentTemplate></ContentTemplate></asp:UpdatePanel>
             <div id="divListStatus" runat="server"></div>
             <div id="divResult" runat="server"></div>
-            <incentive:Repeater ID="repTags" runat="server"></incentive:Repeater>
+            <incentive:Repeater ID="repTags" runat="server"><ItemTemplate><div><asp:LinkButton ID="lnkTag" runat="server" OnClick="lnkTag_Click" CommandArgument='<%# Eval("Name") %>' Text='<%# Eval("Name") %>' /> (<%# Eval("Count") %>) <asp:LinkButton ID="btnDelete" runat="server" OnClick="btnDelete_Click" CommandArgument='<%# Eval("Name") %>' Text="<%$ Resources:incentive, Delete %>" /></div></ItemTemplate></incentive:Repeater>
             <uc:NavigationPanel ID="ctlNavPanel" runat="server"></uc:NavigationPanel>
             <incentive:ListBox ID="lstTags" runat="server"></incentive:ListBox>
         </incentive:FormBodyItem>
