@@ -238,7 +238,7 @@ CREATE TABLE `FeedStatus` (
 CREATE TABLE `FeedPackageFeed` (
   `ContentID` INT NOT NULL,
   `FeedID` INT NOT NULL,
-  `Filter` TEXT NULL,
+  `Filter` TEXT NOT NULL,
   PRIMARY KEY (`ContentID`, `FeedID`)
 ) DEFAULT CHARSET=utf8mb4;
 
