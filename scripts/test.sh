@@ -4,7 +4,7 @@ set -uo pipefail
 cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
 dotnet build Sysazo.Incentive.slnx -v q -nologo || exit 1
-scripts/db.sh fresh || exit 1
+DB_DIR=.db/test DB_PORT=3317 scripts/db.sh fresh || exit 1
 runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe 2>/dev/null)
 passed=0; failed=0; rc=0
 for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
