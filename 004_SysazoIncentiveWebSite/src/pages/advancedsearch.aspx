@@ -1,15 +1,15 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="Sysazo.Incentive.Web.Site.UI.Pages.AdvancedSearch" MasterPageFile="~/masterpages/site.master" %>
 <asp:Content ContentPlaceHolderID="ctlTopPH" runat="server">
     <incentive:FormBody ID="ctlForm" runat="server">
-        <asp:Panel ID="pnlSearch2" runat="server"></asp:Panel>
+        <incentive:Panel ID="pnlSearch2" runat="server"></incentive:Panel>
         <incentive:TextBox ID="txtAnd" runat="server"></incentive:TextBox>
         <incentive:TextBox ID="txtExact" runat="server"></incentive:TextBox>
         <incentive:TextBox ID="txtOr" runat="server"></incentive:TextBox>
         <incentive:TextBox ID="txtExclude" runat="server"></incentive:TextBox>
         <incentive:DropDownList ID="drpDate" runat="server"><asp:ListItem Value="">All</asp:ListItem></incentive:DropDownList>
         <asp:RadioButtonList ID="radType" runat="server" AutoPostBack="true"><asp:ListItem Value="">All</asp:ListItem><asp:ListItem Value="/wiki">Article</asp:ListItem><asp:ListItem Value="/blog">Blog</asp:ListItem><asp:ListItem Value="/file">Files</asp:ListItem></asp:RadioButtonList>
-        <asp:CheckBoxList ID="chkFilter" runat="server"><asp:ListItem Value="articles">Article</asp:ListItem><asp:ListItem Value="blogs">Blog</asp:ListItem><asp:ListItem Value="posts">Post</asp:ListItem><asp:ListItem Value="comments">Comments</asp:ListItem><asp:ListItem Value="files">Files</asp:ListItem><asp:ListItem Value="users">Users</asp:ListItem></asp:CheckBoxList>
-        <asp:Button ID="btnSearchHidden" runat="server" Text="<%$ Resources:incentive, Search %>"></asp:Button>
+        <incentive:CheckBoxList ID="chkFilter" runat="server"><asp:ListItem Value="articles">Article</asp:ListItem><asp:ListItem Value="blogs">Blog</asp:ListItem><asp:ListItem Value="posts">Post</asp:ListItem><asp:ListItem Value="comments">Comments</asp:ListItem><asp:ListItem Value="files">Files</asp:ListItem><asp:ListItem Value="users">Users</asp:ListItem></incentive:CheckBoxList>
+        <incentive:Button ID="btnSearchHidden" runat="server" Text="<%$ Resources:incentive, Search %>"></incentive:Button>
         <incentive:Button ID="btnSearch" runat="server" Text="<%$ Resources:incentive, Search %>"></incentive:Button>
         <incentive:Anchor ID="btnCancel" runat="server"><asp:Literal runat="server" Text="<%$ Resources:incentive, Cancel %>" /></incentive:Anchor>
     </incentive:FormBody>
