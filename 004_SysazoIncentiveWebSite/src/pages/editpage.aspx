@@ -42,4 +42,5 @@
     <uc:DatePicker ID="ctlExpireDate" runat="server"></uc:DatePicker>
     <asp:TextBox ID="txtSummary" runat="server"></asp:TextBox>
     <asp:Timer ID="ctlTimer" runat="server"></asp:Timer>
+    <div id="divProgress" style="display: none"></div>
 </asp:Content>

@@ -8,6 +8,7 @@
 <body>
 <form id="form1" runat="server">
     <asp:DropDownList ID="lstType" runat="server"></asp:DropDownList>
+    <input type="text" id="txtExternalLink" />
     <span id="lblOpenInNewWindow" runat="server"></span>
     <a id="lnkAdd" runat="server"></a>
 </form>

@@ -28,4 +28,5 @@
         <incentive:AnchorButton ID="btnRebuild" runat="server"></incentive:AnchorButton>
         <incentive:AnchorButton ID="btnClear" runat="server"></incentive:AnchorButton>
     </incentive:FormBody>
+    <div id="divProgress" style="display: none"></div>
 </asp:Content>
