@@ -6,9 +6,9 @@
     <incentive:Repeater ID="repPostings" runat="server"><ItemTemplate><div><h2><a id="anchorHeading" runat="server"></a></h2><asp:PlaceHolder ID="divByline" runat="server" /><asp:Literal ID="litDesc" runat="server" /><uc:Likes ID="ctlLikes" runat="server" /><a id="anchorCount" runat="server"></a><uc:TagView ID="ctlTags" runat="server" /></div></ItemTemplate></incentive:Repeater>
     <asp:HiddenField ID="hdnHitCount" runat="server"></asp:HiddenField>
     <p id="pStatus" runat="server"></p>
-    <a id="anchorPrevious" runat="server"></a>
+    <a id="anchorPrevious" runat="server">&lt;</a>
     <asp:Localize ID="locPrevious" runat="server"></asp:Localize>
-    <a id="anchorNext" runat="server"></a>
+    <a id="anchorNext" runat="server">&gt;</a>
     <asp:Localize ID="locNext" runat="server"></asp:Localize>
     <uc:WidgetSingleFrame ID="ctlFrame" runat="server"></uc:WidgetSingleFrame>
 </asp:Content>

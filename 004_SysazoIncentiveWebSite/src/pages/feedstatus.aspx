@@ -8,8 +8,8 @@
             <asp:LinkButton ID="btnSearch" runat="server" Text="<%$ Resources:incentive, Search %>"></asp:LinkButton>
             <div id="divResult" runat="server"></div>
             <incentive:Repeater ID="repList" runat="server"><ItemTemplate><div><asp:LinkButton ID="lnkFeed" runat="server" OnClick="lnkFeed_Click" CommandArgument='<%# Eval("ID") %>' Text='<%# Eval("Title") %>' /> <%# Eval("FeedUrl") %></div></ItemTemplate></incentive:Repeater>
-            <asp:LinkButton ID="lnkFeedPrev" runat="server"></asp:LinkButton>
-            <asp:LinkButton ID="lnkFeedNext" runat="server"></asp:LinkButton>
+            <asp:LinkButton ID="lnkFeedPrev" runat="server" Text="&lt;"></asp:LinkButton>
+            <asp:LinkButton ID="lnkFeedNext" runat="server" Text="&gt;"></asp:LinkButton>
             <div id="divResultInfo" runat="server"></div>
         </incentive:FormBodyItem>
         <incentive:Button ID="btnCancel" runat="server" Text="<%$ Resources:incentive, Cancel %>"></incentive:Button>
@@ -27,8 +27,8 @@
         <incentive:FormBodyItem ID="lblFeedStatus" runat="server">
             <asp:Repeater ID="repStatus" runat="server"><ItemTemplate><div><%# Eval("Updated") %> <%# Eval("Message") %></div></ItemTemplate></asp:Repeater>
             <div id="divStatusInfo" runat="server"></div>
-            <asp:LinkButton ID="lnkPrev" runat="server"></asp:LinkButton>
-            <asp:LinkButton ID="lnkNext" runat="server"></asp:LinkButton>
+            <asp:LinkButton ID="lnkPrev" runat="server" Text="&lt;"></asp:LinkButton>
+            <asp:LinkButton ID="lnkNext" runat="server" Text="&gt;"></asp:LinkButton>
         </incentive:FormBodyItem>
         <incentive:Button ID="btnSave" runat="server" Text="<%$ Resources:incentive, Save %>"></incentive:Button>
         <incentive:AnchorButton ID="btnDelete" runat="server" Text="<%$ Resources:incentive, Delete %>"></incentive:AnchorButton>

@@ -11,8 +11,8 @@
     <asp:UpdatePanel ID="ctlUpd1" runat="server" UpdateMode="Conditional"><ContentTemplate></ContentTemplate></asp:UpdatePanel>
     <incentive:Repeater ID="repWidgets" runat="server"><ItemTemplate><li><a id="anchorItem" runat="server"></a></li></ItemTemplate></incentive:Repeater>
     <li id="liNoResult" runat="server"></li>
-    <asp:LinkButton ID="lnkPrevious" runat="server" OnClick="Navigate_OnClick"></asp:LinkButton>
-    <asp:LinkButton ID="lnkNext" runat="server" OnClick="Navigate_OnClick"></asp:LinkButton>
+    <asp:LinkButton ID="lnkPrevious" runat="server" OnClick="Navigate_OnClick" Text="&lt;"></asp:LinkButton>
+    <asp:LinkButton ID="lnkNext" runat="server" OnClick="Navigate_OnClick" Text="&gt;"></asp:LinkButton>
 </form>
 </body>
 </html>

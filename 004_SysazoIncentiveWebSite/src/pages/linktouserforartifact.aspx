@@ -14,8 +14,8 @@
     <asp:LinkButton ID="lnkSearch" runat="server" Text="<%$ Resources:incentive, Search %>"></asp:LinkButton>
     <incentive:Repeater ID="repItems" runat="server"><ItemTemplate><li><a id="anchorItem" runat="server"></a></li></ItemTemplate></incentive:Repeater>
     <li id="liNoResult" runat="server"></li>
-    <asp:LinkButton ID="lnkPrevious" runat="server" OnClick="Navigate_OnClick"></asp:LinkButton>
-    <asp:LinkButton ID="lnkNext" runat="server" OnClick="Navigate_OnClick"></asp:LinkButton>
+    <asp:LinkButton ID="lnkPrevious" runat="server" OnClick="Navigate_OnClick" Text="&lt;"></asp:LinkButton>
+    <asp:LinkButton ID="lnkNext" runat="server" OnClick="Navigate_OnClick" Text="&gt;"></asp:LinkButton>
 </form>
 </body>
 </html>

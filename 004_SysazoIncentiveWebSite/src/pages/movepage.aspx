@@ -20,8 +20,8 @@
             <asp:HiddenField ID="hdnHitCount" runat="server"></asp:HiddenField>
             <incentive:Repeater ID="repResult" runat="server"><ItemTemplate><span id="spanRadio" runat="server"></span></ItemTemplate></incentive:Repeater>
             <div id="divNavigation" runat="server"></div>
-            <asp:LinkButton ID="lnkPrevious" runat="server" OnClick="Navigate_OnClick"></asp:LinkButton>
-            <asp:LinkButton ID="lnkNext" runat="server" OnClick="Navigate_OnClick"></asp:LinkButton>
+            <asp:LinkButton ID="lnkPrevious" runat="server" OnClick="Navigate_OnClick" Text="&lt;"></asp:LinkButton>
+            <asp:LinkButton ID="lnkNext" runat="server" OnClick="Navigate_OnClick" Text="&gt;"></asp:LinkButton>
         </incentive:FormBodyItem>
         <incentive:Button ID="btnSave" runat="server" Text="<%$ Resources:incentive, Save %>"></incentive:Button>
         <incentive:Anchor ID="lnkCancel" runat="server"><asp:Literal runat="server" Text="<%$ Resources:incentive, Cancel %>" /></incentive:Anchor>

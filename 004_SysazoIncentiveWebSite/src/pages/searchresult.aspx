@@ -23,8 +23,8 @@
     <a id="top25" runat="server"></a>
     <a id="top50" runat="server"></a>
     <asp:Literal ID="lblResultCount" runat="server"></asp:Literal>
-    <a id="lnkPrevTop" runat="server"></a>
-    <a id="lnkNextTop" runat="server"></a>
+    <a id="lnkPrevTop" runat="server">&lt;</a>
+    <a id="lnkNextTop" runat="server">&gt;</a>
     <asp:Literal ID="lblTime" runat="server"></asp:Literal>
     <a id="anchorRSS" runat="server"></a>
     <div id="indexfiles" runat="server"></div>
@@ -37,6 +37,6 @@
     <a id="btm25" runat="server"></a>
     <a id="btm50" runat="server"></a>
     <asp:Literal ID="lblSpaceInfo2" runat="server"></asp:Literal>
-    <a id="lnkPrevBtm" runat="server"></a>
-    <a id="lnkNextBtm" runat="server"></a>
+    <a id="lnkPrevBtm" runat="server">&lt;</a>
+    <a id="lnkNextBtm" runat="server">&gt;</a>
 </asp:Content>
