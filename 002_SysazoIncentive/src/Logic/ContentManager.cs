@@ -164,6 +164,10 @@ namespace Sysazo.Incentive.Logic
                 success = ContentAccess.Insert(content);
 
                 ContentAccess.SetSpace(content.ID, GetSpace(content));
+                // Writing the space gave the row a new version, which a later Update compares.
+                Content stored = ContentAccess.Get(content.ID, true);
+                if (stored != null)
+                    content.Version = stored.Version;
 
                 if (content.Tags != null && content.Tags.Count > 0)
                     TagAccess.Insert(content.ID, content.Tags);
