@@ -15,7 +15,7 @@ fi
 if ! sql -e "select 1" >/dev/null 2>&1; then
   (mariadbd --datadir="$data" --socket="$sock" --port="$port" --bind-address=127.0.0.1 --user=root \
      --pid-file="$dir/mariadb.pid" --log-error="$dir/error.log" --sql-mode=MSSQL \
-     --innodb-ft-min-token-size=1 --innodb-ft-enable-stopword=OFF >/dev/null 2>&1 &)
+     --innodb-ft-min-token-size=1 --innodb-ft-enable-stopword=OFF >/dev/null 2>&1 3>&- &)
   for i in $(seq 1 60); do sql -e "select 1" >/dev/null 2>&1 && break; sleep 0.5; done
 fi
 if [ "${1:-}" = fresh ]; then sql -e "DROP DATABASE IF EXISTS dbo"; fi
