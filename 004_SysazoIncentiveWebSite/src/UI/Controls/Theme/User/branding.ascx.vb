@@ -1,5 +1,5 @@
 Namespace UI.Controls.Theme.User
-    Partial Class Branding
+    Partial Public Class Branding
         Inherits UserControlBase
 
     End Class
