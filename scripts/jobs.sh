@@ -9,7 +9,7 @@ bin=$root/001_SysazoIncentive/src/bin/Debug/net48
 [ -f "$bin/IncentiveJobManager.exe" ] || dotnet build 001_SysazoIncentive/src/SysazoIncentive.vbproj -v q -nologo
 bash scripts/db.sh
 mkdir -p "$root/.run/mail"
-sed -i -e "s|key=\"incentivepath\" value=\"[^\"]*\"|key=\"incentivepath\" value=\"${INCENTIVE_PATH:-$root/004_SysazoIncentiveWebSite/src}\"|" \
+sed -i -e "s|key=\"incentivepath\" value=\"[^\"]*\"|key=\"incentivepath\" value=\"$root/004_SysazoIncentiveWebSite/src\"|" \
   -e "s|pickupDirectoryLocation=\"[^\"]*\"|pickupDirectoryLocation=\"$root/.run/mail\"|" "$bin/IncentiveJobManager.exe.config"
 cd "$bin"
 MONO_IOMAP=all exec mono IncentiveJobManager.exe -cmd
