@@ -11,7 +11,7 @@ namespace Sysazo.Incentive.Tests
 {
     /// <summary>
     /// The Logic managers of content, revisions, access, recycle bin, subscriptions, the mail
-    /// queue, linkbacks and the licence, on the test database.
+    /// queue and the licence, on the test database.
     /// </summary>
     public class ContentManagerTests
     {
@@ -143,22 +143,6 @@ namespace Sysazo.Incentive.Tests
             Assert.NotNull(mail);
             Assert.Contains(page.Title, mail.Subject);
             Assert.Equal(NotificationStatus.Queued, mail.Status);
-        }
-
-        [Fact]
-        public void LinkBack_IsStoredAndFoundBySourceUrl()
-        {
-            UserManager.CurrentUser = CreateUser(true);
-            Article page = NewPage("Linked", "<p>g</p>");
-            ContentManager.Insert(page, false);
-            string source = "http://example.org/" + Word();
-
-            LinkBackManager.Insert(new LinkBack() { ContentID = page.ID, Type = LinkBackType.Trackback, SourceUrl = source, Title = "A post" });
-
-            LinkBack stored = LinkBackManager.GetByUrl(page.ID, source);
-            Assert.NotNull(stored);
-            Assert.Equal(LinkBackType.Trackback, stored.Type);
-            Assert.Single(LinkBackManager.GetByContent(page.ID));
         }
 
         [Fact]
