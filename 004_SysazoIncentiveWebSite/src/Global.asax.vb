@@ -16,6 +16,10 @@ Public Class Global_asax
     ''' </summary>
     Private Shared ReadOnly m_arrRoutes As String(,) = { _
         {"^search/?$", "pages/search.aspx"}, _
+        {"^search/rss/(wiki|blog)/?(\?|$)", "rss.ashx?action=$1&target=search"}, _
+        {"^search/rss/file/?(\?|$)", "rss.ashx?action=files&target=search"}, _
+        {"^search/rss/([^/?]+)/?(\?|$)", "rss.ashx?action=all&target=search&deep=1&id=$1"}, _
+        {"^search/rss/?(\?|$)", "rss.ashx?action=all&target=search"}, _
         {"^search/?(\?|$)", "pages/searchresult.aspx"}, _
         {"^search/([^/?]+)/(wiki|blog|feed|user)/([^/?]*)/?(\?|$)", "pages/searchresult.aspx?parent=$1&type=$2&filter=$3"}, _
         {"^search/([^/?]+)/([^/?]+)/?(\?|$)", "pages/searchresult.aspx?parent=$1&filter=$2"}, _
@@ -26,7 +30,9 @@ Public Class Global_asax
         {"^wiki/([^/?]+)/info/rss/?(\?|$)", "rss.ashx?action=revisions&id=$1"}, _
         {"^wiki/([^/?]+)/info/([0-9]+)/?(\?|$)", "pages/revision.aspx?id=$1&revisionid=$2"}, _
         {"^wiki/([^/?]+)/info/?(\?|$)", "pages/info.aspx?id=$1"}, _
-        {"^(wiki|post)/([^/?]+)/comments/rss/?(\?|$)", "rss.ashx?action=comments&id=$2"}, _
+        {"^(wiki|post)/([^/?]+)/comments/rss/?(\?|$)", "rss.ashx?action=comments&target=$1&id=$2"}, _
+        {"^blog/rss/?(\?|$)", "rss.ashx?action=blog&target=blog"}, _
+        {"^blog/comments/rss/?(\?|$)", "rss.ashx?action=comments&target=blog"}, _
         {"^wiki/([^/?]+)/rss/?(\?|$)", "rss.ashx?action=wiki&id=$1"}, _
         {"^blog/([^/?]+)/rss/?(\?|$)", "rss.ashx?action=blog&target=blog&id=$1"}, _
         {"^feed/([^/?]+)/rss/?(\?|$)", "rss.ashx?action=feeds&id=$1"}, _

@@ -251,6 +251,22 @@ namespace Sysazo.Incentive.Tests
         }
 
         [Fact]
+        public void TrackbackHandler_AnswersErrorWithoutUrl_And503WhenDisabled()
+        {
+            SettingsManager.Insert("general.enabletrackback", "1");
+            Post post = Insert(new Post() { Title = "Untracked post", Body = "<p>p</p>" }, null);
+
+            string response = Serve(new TrackbackHandler(), new Request("POST", "/trackback.ashx", "id=" + post.ID, "application/x-www-form-urlencoded", "title=No+url", null));
+            Assert.Contains("<error>1</error>", response);
+
+            SettingsManager.Insert("general.enabletrackback", "0");
+            Request refused = new Request("POST", "/trackback.ashx", "id=" + post.ID, "application/x-www-form-urlencoded", "url=http%3A%2F%2Fexample.org%2F", null);
+            Serve(new TrackbackHandler(), refused);
+            SettingsManager.Insert("general.enabletrackback", "1");
+            Assert.Equal(503, refused.Status);
+        }
+
+        [Fact]
         public void FileHandler_SendsStoredFileAnd404ForMissingSlug()
         {
             string upload = Path.GetTempFileName();

@@ -21,7 +21,7 @@ namespace Sysazo.Incentive.Web.Handlers
             if (!enableTrackback)
             {
                 context.Response.StatusCode = 503;
-                context.Response.Status = "Service Unavailable";
+                context.Response.Status = "503 Service Unavailable";
                 context.Response.End();
                 return;
             }
@@ -92,6 +92,10 @@ namespace Sysazo.Incentive.Web.Handlers
                     {
                         SendResponse(context, ex.ToString());
                     }
+                }
+                else
+                {
+                    SendResponse(context, "No url given.");
                 }
             }
             else
