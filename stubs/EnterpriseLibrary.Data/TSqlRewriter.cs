@@ -422,10 +422,9 @@ namespace Microsoft.Practices.EnterpriseLibrary.Data
             {
                 int end = s.IndexOf('"', i + 1);
                 if (end < 0) end = s.Length;
-                string phrase = s.Substring(i + 1, end - i - 1).Trim();
+                string phrase = s.Substring(i + 1, end - i - 1);
                 i = Math.Min(end + 1, s.Length);
-                if (!phrase.EndsWith("*") || phrase.TrimEnd('*').Trim().Contains(' ')) return "\"" + phrase.TrimEnd('*').Trim() + "\"";
-                return phrase.TrimEnd('*').Trim() + "*";
+                return Word(phrase);
             }
             if (Keyword(s, ref i, "FORMSOF"))
             {
@@ -434,11 +433,19 @@ namespace Microsoft.Practices.EnterpriseLibrary.Data
                 int close = s.IndexOf(')', i);
                 string[] args = s.Substring(i + 1, (close < 0 ? s.Length : close) - i - 1).Split(',');
                 i = close < 0 ? s.Length : close + 1;
-                return "(" + string.Join(" ", args.Skip(1).Select(a => a.Trim().Trim('"').TrimEnd('*') + "*")) + ")";
+                return "(" + string.Join(" ", args.Skip(1).Select(a => Word(a.Trim().Trim('"').TrimEnd('*') + "*"))) + ")";
             }
             int start = i;
             while (i < s.Length && !char.IsWhiteSpace(s[i]) && s[i] != '(' && s[i] != ')' && s[i] != '"') i++;
-            return s.Substring(start, i - start);
+            return Word(s.Substring(start, i - start));
+        }
+
+        /// <summary>A word ending in * is a prefix; anything but a plain word is searched as a phrase.</summary>
+        static string Word(string text)
+        {
+            string word = text.Trim().TrimEnd('*').Trim();
+            bool plain = word.Length > 0 && word.All(c => char.IsLetterOrDigit(c) || c == '_');
+            return plain && text.Trim().EndsWith("*") ? word + "*" : "\"" + word + "\"";
         }
 
         static bool Keyword(string s, ref int i, string word)

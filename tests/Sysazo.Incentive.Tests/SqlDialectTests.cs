@@ -156,6 +156,10 @@ ORDER BY Rank DESC");
                 Assert.Equal(both, reader.GetInt32(0));
                 Assert.False(reader.Read());
             }
+            // A term with characters of MariaDB's boolean syntax is searched as a phrase.
+            database.SetParameterValue(command, "Query", "\"" + word + "alpha@beta*\"");
+            using (IDataReader reader = database.ExecuteReader(command))
+                Assert.False(reader.Read());
         }
 
         int AddFeed(string title)
