@@ -202,7 +202,7 @@ namespace Sysazo.Incentive.Web.Handlers
             }
             return string.Format("{0}://{1}{2}",
                 Context.Request.Url.Scheme,
-                Context.Request.Url.Host,
+                Context.Request.Url.Authority,
                 url);
         }
 
