@@ -124,14 +124,8 @@ namespace Microsoft.Practices.EnterpriseLibrary.Data
             switch (part.ToLowerInvariant())
             {
                 case "year": case "yy": case "yyyy": return "YEAR(" + date + ")";
-                case "quarter": case "qq": case "q": return "QUARTER(" + date + ")";
                 case "month": case "mm": case "m": return "MONTH(" + date + ")";
-                case "dayofyear": case "dy": case "y": return "DAYOFYEAR(" + date + ")";
                 case "day": case "dd": case "d": return "DAYOFMONTH(" + date + ")";
-                case "weekday": case "dw": return "DAYOFWEEK(" + date + ")";
-                case "hour": case "hh": return "HOUR(" + date + ")";
-                case "minute": case "mi": case "n": return "MINUTE(" + date + ")";
-                case "second": case "ss": case "s": return "SECOND(" + date + ")";
             }
             throw new NotSupportedException("DATEPART " + part);
         }
@@ -144,9 +138,6 @@ namespace Microsoft.Practices.EnterpriseLibrary.Data
                 case "year": case "yy": case "yyyy": return "(YEAR(" + to + ") - YEAR(" + from + "))";
                 case "month": case "mm": case "m": return "PERIOD_DIFF(EXTRACT(YEAR_MONTH FROM " + to + "), EXTRACT(YEAR_MONTH FROM " + from + "))";
                 case "day": case "dd": case "d": return "DATEDIFF(" + to + ", " + from + ")";
-                case "hour": case "hh": return "TIMESTAMPDIFF(HOUR, DATE_FORMAT(" + from + ", '%Y-%m-%d %H:00'), DATE_FORMAT(" + to + ", '%Y-%m-%d %H:00'))";
-                case "minute": case "mi": case "n": return "TIMESTAMPDIFF(MINUTE, DATE_FORMAT(" + from + ", '%Y-%m-%d %H:%i'), DATE_FORMAT(" + to + ", '%Y-%m-%d %H:%i'))";
-                case "second": case "ss": case "s": return "TIMESTAMPDIFF(SECOND, DATE_FORMAT(" + from + ", '%Y-%m-%d %H:%i:%s'), DATE_FORMAT(" + to + ", '%Y-%m-%d %H:%i:%s'))";
             }
             throw new NotSupportedException("DATEDIFF " + part);
         }
@@ -194,12 +185,7 @@ namespace Microsoft.Practices.EnterpriseLibrary.Data
                 case SqlDataTypeOption.BigInt: case SqlDataTypeOption.Int: case SqlDataTypeOption.SmallInt: return "CAST(" + v + " AS SIGNED)";
                 case SqlDataTypeOption.TinyInt: case SqlDataTypeOption.Bit: return "CAST(" + v + " AS UNSIGNED)";
                 case SqlDataTypeOption.Decimal: case SqlDataTypeOption.Numeric:
-                    return "CAST(" + v + " AS DECIMAL(" + string.Join(",", p.Select(l => l.Value)) + "))";
-                case SqlDataTypeOption.Money: return "CAST(" + v + " AS DECIMAL(19,4))";
-                case SqlDataTypeOption.Float: case SqlDataTypeOption.Real: return "CAST(" + v + " AS DOUBLE)";
-                case SqlDataTypeOption.DateTime: case SqlDataTypeOption.DateTime2: case SqlDataTypeOption.SmallDateTime: return "CAST(" + v + " AS DATETIME(3))";
-                case SqlDataTypeOption.Date: return "CAST(" + v + " AS DATE)";
-                case SqlDataTypeOption.UniqueIdentifier: return "CAST(" + v + " AS CHAR(36))";
+                    return "CAST(" + v + " AS DECIMAL(" + (p.Count == 0 ? "18" : string.Join(",", p.Select(l => l.Value))) + "))";
                 case SqlDataTypeOption.Binary: case SqlDataTypeOption.VarBinary: case SqlDataTypeOption.Timestamp: case SqlDataTypeOption.Rowversion:
                     bool fixedSize = Option(type) == SqlDataTypeOption.Binary;
                     if (!IsText(value)) return "UNHEX(LPAD(HEX(" + v + "), " + 2 * (fixedSize && n > 0 ? n : 4) + ", '0'))";
@@ -357,9 +343,7 @@ namespace Microsoft.Practices.EnterpriseLibrary.Data
             return sb.ToString();
         }
 
-        static readonly HashSet<string> reserved = new HashSet<string>(("RECURSIVE ROWS RANGE OVER READ WRITE KEYS LIMIT INTERVAL DIV MOD XOR REGEXP RLIKE "
-            + "LONG LEAVE LOOP REPEAT SHOW SIGNAL SPATIAL USAGE ZEROFILL LINES CHANGE DUAL FORCE IGNORE KILL LEADING RELEASE RENAME "
-            + "REPLACE REQUIRE SCHEMAS SENSITIVE SEPARATOR STARTING UNDO UNLOCK UNSIGNED").Split(' '), StringComparer.OrdinalIgnoreCase);
+        static readonly HashSet<string> reserved = new HashSet<string>("RECURSIVE ROWS RANGE OVER READ WRITE KEYS LIMIT INTERVAL LONG USAGE".Split(' '), StringComparer.OrdinalIgnoreCase);
 
         static string Token(TSqlParserToken t)
         {

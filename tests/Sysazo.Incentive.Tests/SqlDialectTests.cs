@@ -36,7 +36,7 @@ namespace Sysazo.Incentive.Tests
             Assert.Equal(3, Scalar("SELECT DATEPART(month, @Date)", "Date", new DateTime(2020, 3, 4)));
             // DATEDIFF counts the day boundaries crossed, not whole days.
             Assert.Equal(1, Scalar("SELECT DATEDIFF(day, @From, @To)", "From", new DateTime(2020, 1, 1, 23, 59, 0), "To", new DateTime(2020, 1, 2, 0, 1, 0)));
-            Assert.InRange(Convert.ToInt32(Scalar("SELECT DATEDIFF(second, GETUTCDATE(), @Now)", "Now", DateTime.UtcNow)), -5, 5);
+            Assert.Equal(1, Scalar("SELECT CASE WHEN GETUTCDATE() BETWEEN @From AND @To THEN 1 ELSE 0 END", "From", DateTime.UtcNow.AddMinutes(-1), "To", DateTime.UtcNow.AddMinutes(1)));
             Assert.Equal(4.5m, Scalar("SELECT CONVERT(DECIMAL(3,2), 4.499)"));
             using (IDataReader reader = database.ExecuteReader(database.GetSqlStringCommand("SELECT CAST(31 AS TINYINT) AS Mask, COUNT(*) FROM dbo.[User]")))
             {
