@@ -1,7 +1,7 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="Sysazo.Incentive.Web.Site.UI.Pages.PageException" %>
 <!DOCTYPE html>
 <html>
-<head>
+<head runat="server">
     <title></title>
 </head>
 <body>
