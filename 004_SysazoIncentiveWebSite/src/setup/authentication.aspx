@@ -7,7 +7,7 @@
     <asp:TextBox ID="txtPassword" runat="server" TextMode="Password"></asp:TextBox>
     <div id="msgPassword" runat="server"></div>
     <asp:TextBox ID="txtPassword2" runat="server" TextMode="Password"></asp:TextBox>
-    <div id="msgPassword2" runat="server"></div>
+    <div id="msgPassword2" runat="server" class="error" visible="false"><asp:Localize runat="server" Text="<%$ Resources:incentive, PasswordMismatch %>" /></div>
     <asp:TextBox ID="txtAdUsername" runat="server"></asp:TextBox>
     <div id="msgAdUsername" runat="server"></div>
     <asp:TextBox ID="txtAdPassword" runat="server" TextMode="Password"></asp:TextBox>
