@@ -57,6 +57,18 @@ namespace Sysazo.Incentive.Tests
         }
 
         [Fact]
+        public void Insert_StoresACommentPostedWithoutAllowedChildren()
+        {
+            UserManager.CurrentUser = CreateUser(true);
+            Article page = NewPage("Commented", "<p>text</p>");
+            ContentManager.Insert(page, false);
+
+            Comment comment = new Comment() { ParentID = page.ID, Title = "Re", Body = "<p>nice</p>", Visible = true };
+            Assert.True(ContentManager.Insert(comment, false));
+            Assert.Equal(ContentType.All, ContentManager.Get(comment.ID).AllowedChildren);
+        }
+
+        [Fact]
         public void Search_FindsPageByAWordOfItsBody()
         {
             UserManager.CurrentUser = CreateUser(true);

@@ -94,6 +94,14 @@ namespace Sysazo.Incentive.Tests
         }
 
         [Fact]
+        public void Synchronize_StoresAFeedThatCannotBeRead()
+        {
+            string url = "http://127.0.0.1:1/" + UserManagerTests.Unique("feed") + ".xml";
+            FeedManager.Synchronize(url);
+            Assert.Equal(url, FeedManager.GetByLink(url).Title);
+        }
+
+        [Fact]
         public void Search_FindsFeedsByTheirOwnOrTheirItemsText()
         {
             string word = UserManagerTests.Unique("y");

@@ -151,6 +151,8 @@ namespace Sysazo.Incentive.Logic
             content.Modified = now;
             if (content.ModifiedBy == 0) content.ModifiedBy = user.ID;
             if (content.ModifiedName == null) content.ModifiedName = user.Name;
+            // Content saved without allowed children (a page from EditPage, a comment) allows all.
+            if (content.AllowedChildren == null) content.AllowedChildren = ContentType.All;
 
             content.Slug = GetSlug(!string.IsNullOrEmpty(content.Slug) ? content.Slug : GetSlugBase(content), true);
             if (string.IsNullOrEmpty(content.Slug))

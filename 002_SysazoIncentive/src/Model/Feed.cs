@@ -16,12 +16,13 @@ namespace Sysazo.Incentive.Model
         public string Title { get; set; }
         public string Description { get; set; }
         public bool Enabled { get; set; }
-        public DateTime Created { get; set; }
+        // A new feed (EditFeed, FeedManager.Synchronize) is stamped now, with no user name.
+        public DateTime Created { get; set; } = DateTime.UtcNow;
         public int CreatedBy { get; set; }
-        public string CreatedName { get; set; }
-        public DateTime Modified { get; set; }
+        public string CreatedName { get; set; } = string.Empty;
+        public DateTime Modified { get; set; } = DateTime.UtcNow;
         public int ModifiedBy { get; set; }
-        public string ModifiedName { get; set; }
+        public string ModifiedName { get; set; } = string.Empty;
         public string Filter { get; set; }
     }
 
