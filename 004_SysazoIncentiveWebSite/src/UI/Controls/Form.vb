@@ -28,5 +28,14 @@ Namespace UI.Controls
             End With
         End Sub
 #End Region
+
+        ''' <summary>
+        ''' The scripts of the page find the form by the id it renders.
+        ''' </summary>
+        Public Overrides ReadOnly Property ClientID() As String
+            Get
+                Return "aspnetForm"
+            End Get
+        End Property
     End Class
 End Namespace
