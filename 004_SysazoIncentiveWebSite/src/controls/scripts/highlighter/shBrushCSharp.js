@@ -1,0 +1,1 @@
+// Brush CSharp of the code highlighter (shCore.js); the code calls nothing of it.

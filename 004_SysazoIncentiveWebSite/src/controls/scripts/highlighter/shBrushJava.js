@@ -1,0 +1,1 @@
+// Brush Java of the code highlighter (shCore.js); the code calls nothing of it.

@@ -1,0 +1,1 @@
+// Brush Xml of the code highlighter (shCore.js); the code calls nothing of it.

@@ -1,0 +1,1 @@
+// Registered by the Comments control; the code calls no function of it.

@@ -1,0 +1,1 @@
+// Registered for Internet Explorer 6 by the site master; the code calls nothing of it.
