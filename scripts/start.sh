@@ -4,6 +4,8 @@
 # `start.sh stop` stops them (the database keeps running; its data stays in .db/).
 set -euo pipefail
 cd "$(dirname "$0")/.."
+# The servers started below keep no descriptor of the caller's open (a build lock, say).
+for fd in /proc/$$/fd/*; do fd=${fd##*/}; [ "$fd" -gt 2 ] && [ "$fd" -lt 255 ] && eval "exec $fd>&-"; done 2>/dev/null
 root=$PWD
 run=$root/.run; web=$root/004_SysazoIncentiveWebSite/src; port=${PORT:-8080}
 

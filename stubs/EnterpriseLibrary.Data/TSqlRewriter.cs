@@ -273,6 +273,10 @@ namespace Microsoft.Practices.EnterpriseLibrary.Data
                     + " INTO " + string.Join(", ", sets.Select(s => s.Variable.Name))
                     + Render(sets.Last().LastTokenIndex + 1, TrimEnd(select.LastTokenIndex));
             }
+            // DROP TABLE of a #temp table drops the temporary table only: a plain DROP TABLE would commit.
+            DropTableStatement drop = statement as DropTableStatement;
+            if (drop != null && drop.Objects.All(o => o.BaseIdentifier.Value.StartsWith("#")))
+                return "DROP TEMPORARY TABLE " + Render(drop.Objects.First().FirstTokenIndex, TrimEnd(drop.LastTokenIndex));
             if (select != null && select.Into != null)
             {
                 // SELECT ... INTO #t makes a temporary table.

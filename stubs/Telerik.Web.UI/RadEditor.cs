@@ -1,7 +1,7 @@
 // Stand-in for Telerik's RadEditor (Telerik.Web.UI control suite; not served by any registry):
 // the editable area is a textarea of HTML; Content is what was set or posted. The textarea itself is
-// not posted: on submit its text goes URI-encoded into a hidden field (so no request validation trips
-// on the HTML), and the server decodes it. Posted content passes
+// not posted: on each input or change its text goes URI-encoded into a hidden field (so no request
+// validation trips on the HTML), and the server decodes it. Posted content passes
 // the enabled filters (RemoveScripts drops script elements) and the Word clean-up of
 // StripFormattingOptions; the RadEditorStatistics module shows the word and character count.
 using System;
@@ -120,13 +120,6 @@ namespace Telerik.Web.UI
                 TextChanged(this, EventArgs.Empty);
         }
 
-        protected override void OnPreRender(EventArgs e)
-        {
-            base.OnPreRender(e);
-            ScriptManager.RegisterOnSubmitStatement(this, typeof(RadEditor), ClientID, string.Format(
-                "var t = document.getElementById('{0}_Content'), v = document.getElementById('{0}_Value'); if (t && v) v.value = encodeURIComponent(t.value);", ClientID));
-        }
-
         protected override void AddAttributesToRender(HtmlTextWriter writer)
         {
             // The skin's class is rendered besides the control's own, which stays as set.
@@ -146,6 +139,9 @@ namespace Telerik.Web.UI
             writer.RenderEndTag();
 
             writer.AddAttribute(HtmlTextWriterAttribute.Id, ClientID + "_Content");
+            var copy = string.Format("document.getElementById('{0}_Value').value = encodeURIComponent(this.value);", ClientID);
+            writer.AddAttribute("oninput", copy);
+            writer.AddAttribute("onchange", copy);
             writer.AddAttribute(HtmlTextWriterAttribute.Rows, "15");
             writer.AddStyleAttribute(HtmlTextWriterStyle.Width, "100%");
             writer.AddStyleAttribute(HtmlTextWriterStyle.Height, Height.IsEmpty ? "300px" : "100%");

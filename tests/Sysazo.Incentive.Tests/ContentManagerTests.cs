@@ -69,6 +69,76 @@ namespace Sysazo.Incentive.Tests
         }
 
         [Fact]
+        public void StoredContent_HasAnEmptyTagListAndReadsItsAccessList()
+        {
+            User reader = CreateUser(false);
+            UserManager.CurrentUser = CreateUser(true);
+            Article page = NewPage("Untagged", "<p>g</p>", new AccessControlEntry(reader.ID, null, AccessMask.Read));
+            ContentManager.Insert(page, false);
+
+            Content stored = ContentManager.Get(page.ID);
+
+            Assert.Empty(stored.Tags);
+            Assert.Contains(stored.AccessControlList, e => e.UserID == reader.ID && e.AccessMask == AccessMask.Read);
+        }
+
+        [Fact]
+        public void Insert_InATransactionLeftIncomplete_IsRolledBack()
+        {
+            UserManager.CurrentUser = CreateUser(true);
+            Article parent = NewPage("Parent", "<p>h</p>");
+            ContentManager.Insert(parent, false);
+            Article child = NewPage("Rolled back " + Word(), "<p>i</p>");
+            child.AccessControlList = null;
+            child.ParentID = parent.ID;
+
+            using (new System.Transactions.TransactionScope())
+                ContentManager.Insert(child, false);
+
+            Assert.Equal(0, ContentManager.GetCount(parent.ID, null, ContentType.Article));
+        }
+
+        [Fact]
+        public void Search_KeepsAMovedPage_AndAnyAndNoneOfTheWordsKeepTheirMeaning()
+        {
+            UserManager.CurrentUser = CreateUser(true);
+            string all = Word(), any = Word(), none = Word();
+            Article found = NewPage("Found", "<p>" + all + " " + any + "</p>");
+            Article excluded = NewPage("Excluded", "<p>" + all + " " + any + " " + none + "</p>");
+            Article target = NewPage("Target", "<p>j</p>");
+            ContentManager.Insert(found, false);
+            ContentManager.Insert(excluded, false);
+            ContentManager.Insert(target, false);
+            ContentManager.Move(found.ID, target.ID);
+
+            // As the advanced search writes "all these words", "any of these words", "none of these words".
+            PagedList<Content> result = ContentManager.Search(new Query() { Text = all + " ( OR " + Word() + " OR " + any + ") NOT " + none, PageSize = 10 });
+
+            Assert.Equal(new[] { found.ID }, result.Select(c => c.ID));
+        }
+
+        [Fact]
+        public void Comment_OfAReaderIsStoredAndItsAuthorMayEditIt()
+        {
+            User reader = CreateUser(false);
+            UserManager.CurrentUser = CreateUser(true);
+            Article page = NewPage("Open for comments", "<p>k</p>", new AccessControlEntry(reader.ID, null, AccessMask.Read));
+            ContentManager.Insert(page, false);
+
+            UserManager.CurrentUser = reader;
+            Comment comment = new Comment() { ParentID = page.ID, Title = "Re", Body = "<p>first</p>", Visible = true };
+            Assert.True(ContentManager.Insert(comment, false));
+            Article subpage = NewPage("Not allowed", "<p>l</p>");
+            subpage.ParentID = page.ID;
+            Assert.Throws<AccessException>(() => ContentManager.Insert(subpage, false));
+
+            Comment stored = (Comment)ContentManager.Get(comment.ID);
+            stored.Body = "<p>edited</p>";
+            Assert.True(ContentManager.Update(stored, false));
+            Assert.Equal("<p>edited</p>", ContentManager.Get(comment.ID).Body);
+        }
+
+        [Fact]
         public void Search_FindsPageByAWordOfItsBody()
         {
             UserManager.CurrentUser = CreateUser(true);

@@ -44,6 +44,18 @@ namespace Sysazo.Incentive.Tests
         }
 
         [Fact]
+        public void Children_WithoutAnAskedOrder_FollowTheStoredSortOrder()
+        {
+            UserManager.CurrentUser = UserManagerTests.CreateUser(UserManagerTests.Unique("a"), true);
+            Article root = AddPage(null, UserManagerTests.Unique("Sorted "));
+            Article first = AddPage(root.ID, "first"), second = AddPage(root.ID, "second"), third = AddPage(root.ID, "third");
+
+            ContentManager.SetSortOrder(new List<Content>() { third, first, second });
+
+            Assert.Equal(new[] { "third", "first", "second" }, ContentManager.GetChildren(root.ID, ContentType.Article).Select(c => c.Title));
+        }
+
+        [Fact]
         public void SubtreeSearch_PagesDescendantsAndParentsRunFromTheTop()
         {
             UserManager.CurrentUser = UserManagerTests.CreateUser(UserManagerTests.Unique("a"), true);

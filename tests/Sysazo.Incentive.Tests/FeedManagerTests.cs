@@ -102,6 +102,14 @@ namespace Sysazo.Incentive.Tests
         }
 
         [Fact]
+        public void Feeds_OfAPackageBeingEdited_CanBeKeptInViewState()
+        {
+            var feeds = new System.Collections.Generic.List<Feed>() { FeedManager.Get(AddFeed("Kept").ID) };
+
+            new System.Web.UI.LosFormatter().Serialize(new System.IO.StringWriter(), feeds);
+        }
+
+        [Fact]
         public void Search_FindsFeedsByTheirOwnOrTheirItemsText()
         {
             string word = UserManagerTests.Unique("y");

@@ -15,6 +15,14 @@ namespace Sysazo.Incentive.Tests
         }
 
         [Fact]
+        public void OrGroupAndNotKeepTheirMeaning()
+        {
+            var fts = new FullTextSearch("\"exact words\" all ( OR one OR two) NOT none", FullTextSearchOptions.TrimPrefixAll);
+
+            Assert.Equal("\"exact words*\" AND \"all*\" AND (\"one*\" OR \"two*\") AND NOT \"none*\"", fts.NormalForm);
+        }
+
+        [Fact]
         public void TextWithoutTermsGivesAnEmptyCondition()
         {
             var fts = new FullTextSearch("\"\" * ()", FullTextSearchOptions.TrimPrefixAll);

@@ -282,6 +282,13 @@ namespace Sysazo.Incentive.Tests
         }
 
         [Fact]
+        public void PrepareSearch_FiltersTheTypesTheResultsPageLabels()
+        {
+            Assert.Equal(ContentType.Blog | ContentType.Post | ContentType.Profile, Sysazo.Incentive.Web.Helper.ContentHelper.PrepareSearch("x", "", "BPU", null).ContentType);
+            Assert.Equal(ContentType.Article | ContentType.Comment | ContentType.File, Sysazo.Incentive.Web.Helper.ContentHelper.PrepareSearch("x", "", "ACF", null).ContentType);
+        }
+
+        [Fact]
         public void ThemeManager_GivesTheThemeUrlBelowTheApplication()
         {
             HttpContext.Current = new HttpContext(new Request("GET", "/wiki", null, null, null, null));

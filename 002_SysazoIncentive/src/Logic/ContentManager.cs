@@ -77,7 +77,12 @@ namespace Sysazo.Incentive.Logic
                 PageSize = pageSize,
                 Count = count,
                 AddSearchTerm = false,
-                SortItems = sortItems ?? new List<SortItem>()
+                // Where no order is asked for, the order stored by SetSortOrder, then the ID.
+                SortItems = sortItems != null && sortItems.Count > 0 ? sortItems : new List<SortItem>()
+                {
+                    new SortItem(SortColumn.SortIndex, SortDirection.Ascending),
+                    new SortItem(SortColumn.ID, SortDirection.Ascending)
+                }
             };
 
             PagedList<Content> children = ContentAccess.Search(query);
@@ -133,14 +138,16 @@ namespace Sysazo.Incentive.Logic
         #region Insert, Update
 
         /// <summary>
-        /// Inserts new content below its parent, for which the user needs Create. The slug is made
+        /// Inserts new content below its parent, for which the user needs Create (a comment needs
+        /// Read on what it comments). The slug is made
         /// unique; without an access list the content takes its parent's. A posted file is moved
         /// into the file store. With notify, the subscribers of the content are told.
         /// </summary>
         public static bool Insert(Content content, bool notify)
         {
-            if (content.ParentID.HasValue && !HasAccess(content.ParentID.Value, AccessMask.Create))
-                throw new AccessException(AccessMask.Create);
+            AccessMask needed = content is Comment ? AccessMask.Read : AccessMask.Create;
+            if (content.ParentID.HasValue && !HasAccess(content.ParentID.Value, needed))
+                throw new AccessException(needed);
 
             User user = UserManager.CurrentUser;
             DateTime now = DateTime.UtcNow;
@@ -160,6 +167,8 @@ namespace Sysazo.Incentive.Logic
 
             content.SearchText = GetSearchText(content);
 
+            // Taken before the insert gives the content its ID (and a stored, empty list to read).
+            IList<AccessControlEntry> acl = content.AccessControlList;
             bool success;
             using (TransactionScope ts = new TransactionScope())
             {
@@ -174,7 +183,6 @@ namespace Sysazo.Incentive.Logic
                 if (content.Tags != null && content.Tags.Count > 0)
                     TagAccess.Insert(content.ID, content.Tags);
 
-                IList<AccessControlEntry> acl = content.AccessControlList;
                 if (acl == null && content.ParentID.HasValue)
                     acl = AccessControlAccess.GetAccessControlList(content.ParentID.Value);
                 if (acl != null)
@@ -210,7 +218,9 @@ namespace Sysazo.Incentive.Logic
         /// </summary>
         public static bool Update(Content content, bool createRevision, bool notify, bool checkAccess, string changeDescription)
         {
-            if (checkAccess && !HasAccess(content.ID, AccessMask.Write))
+            // A comment may also be edited by its author.
+            if (checkAccess && !HasAccess(content.ID, AccessMask.Write)
+                && !(content is Comment && content.CreatedBy == UserManager.CurrentUser.ID))
                 throw new AccessException(AccessMask.Write);
 
             bool success;
@@ -485,6 +495,7 @@ namespace Sysazo.Incentive.Logic
             using (TransactionScope ts = new TransactionScope())
             {
                 content.ParentID = targetID;
+                content.SearchText = GetSearchText(content);
                 success = ContentAccess.Update(content);
 
                 if (success)

@@ -17,6 +17,7 @@ namespace Sysazo.Incentive.Model
     public abstract class Content : ILikeable
     {
         private AttributeDictionary attributes = new AttributeDictionary();
+        private IList<AccessControlEntry> accessControlList;
 
         public int ID { get; set; }
         public int? ParentID { get; set; }
@@ -25,7 +26,7 @@ namespace Sysazo.Incentive.Model
         public string Title { get; set; }
         public string Summary { get; set; }
         public string Body { get; set; }
-        public IList<string> Tags { get; set; }
+        public IList<string> Tags { get; set; } = new List<string>();
 
         /// <summary>
         /// The tags as stored in the Tags column, joined by ", "; null when there are none.
@@ -89,8 +90,18 @@ namespace Sysazo.Incentive.Model
 
         /// <summary>
         /// The access list to store with the content on insert; null keeps what is inherited.
+        /// Of stored content it is read from the database on first use when it was not set.
         /// </summary>
-        public IList<AccessControlEntry> AccessControlList { get; set; }
+        public IList<AccessControlEntry> AccessControlList
+        {
+            get
+            {
+                if (accessControlList == null && ID != 0)
+                    accessControlList = ContentManager.GetAccessControlList(ID);
+                return accessControlList;
+            }
+            set { accessControlList = value; }
+        }
 
         /// <summary>
         /// Visible when Visible is set and UTC now lies inside the optional From/To window.

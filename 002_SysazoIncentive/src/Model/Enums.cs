@@ -95,7 +95,9 @@ namespace Sysazo.Incentive.Model
         Title,
         Created,
         Modified,
-        Popularity
+        Popularity,
+        SortIndex,
+        ID
     }
 
     /// <summary>

@@ -7,6 +7,7 @@ namespace Sysazo.Incentive.Model
     /// An outside feed that is read into FeedItems. Filter is the package's filter on this feed
     /// (FeedPackageFeed.Filter), read only where the query selects it.
     /// </summary>
+    [Serializable]
     public class Feed
     {
         public int ID { get; set; }

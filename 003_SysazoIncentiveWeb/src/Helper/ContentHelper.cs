@@ -130,10 +130,10 @@ namespace Sysazo.Incentive.Web.Helper
                             cType = cType | ContentType.Article;
                             break;
                         case 'B':
-                            cType = cType | ContentType.Post;
+                            cType = cType | ContentType.Blog;
                             break;
                         case 'P':
-                            cType = cType | ContentType.Article;
+                            cType = cType | ContentType.Post;
                             break;
                         case 'D':
                             break;
@@ -146,7 +146,7 @@ namespace Sysazo.Incentive.Web.Helper
                             cType = cType | ContentType.File;
                             break;
                         case 'U':
-                            cType = cType | ContentType.Comment;
+                            cType = cType | ContentType.Profile;
                             break;
                         default:
                             break;

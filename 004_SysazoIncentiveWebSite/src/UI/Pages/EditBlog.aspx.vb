@@ -100,13 +100,13 @@ Namespace UI.Pages
                         For Each acl As AccessControlEntry In CurrentContent.AccessControlList
                             ' Only an exact mask of ListRead Or ReadWrite counts, so an entry
                             ' holding FullControl or extra bits is not listed as a writer.
-                            If acl.UserID IsNot Nothing AndAlso acl.AccessMask = (AccessMask.Read Or AccessMask.Write) Then
+                            If acl.UserID IsNot Nothing AndAlso acl.AccessMask = (AccessMask.Read Or AccessMask.Write Or AccessMask.Create) Then
                                 Dim user As User = UserManager.Get((acl.UserID))
                                 If user IsNot Nothing Then writers.Add(String.Format("{0},{1}", user.ID, user.Name))
                             ElseIf acl.UserGroupID IsNot Nothing Then
                                 ' An Everyone entry with the writer mask discards any individual
                                 ' writers found so far and ends the loop.
-                                If acl.UserGroupID = UserManager.Everyone.ID AndAlso acl.AccessMask = (AccessMask.Read Or AccessMask.Write) Then
+                                If acl.UserGroupID = UserManager.Everyone.ID AndAlso acl.AccessMask = (AccessMask.Read Or AccessMask.Write Or AccessMask.Create) Then
                                     writers.Clear()
                                     radWriters.SelectedIndex = 0
                                     Exit For
@@ -517,14 +517,14 @@ Namespace UI.Pages
                             ' Matching is by user ID, the first field of "ID,Name". An owner who
                             ' is also picked as writer keeps FullControl with ReadWrite ORed in.
                             If Integer.Parse(strBlock.Split(","c)(0)) = colACLBlock.UserID Then
-                                colACLBlock.AccessMask = colACLBlock.AccessMask Or AccessMask.Write
+                                colACLBlock.AccessMask = colACLBlock.AccessMask Or AccessMask.Write Or AccessMask.Create
                                 blnFound = True
                             End If
 
                         End If
                     Next
                     If Not blnFound Then
-                        colAccess.Add(New AccessControlEntry(Integer.Parse(strBlock.Split(","c)(0)), Nothing, AccessMask.Read Or AccessMask.Write))
+                        colAccess.Add(New AccessControlEntry(Integer.Parse(strBlock.Split(","c)(0)), Nothing, AccessMask.Read Or AccessMask.Write Or AccessMask.Create))
                     End If
                 Next
 
@@ -533,7 +533,7 @@ Namespace UI.Pages
                 For Each colACLBlock As AccessControlEntry In colAccess
                     If colACLBlock.UserGroupID IsNot Nothing Then
                         If UserManager.Everyone.ID = colACLBlock.UserGroupID Then
-                            colACLBlock.AccessMask = colACLBlock.AccessMask Or AccessMask.Write Or AccessMask.Read
+                            colACLBlock.AccessMask = colACLBlock.AccessMask Or AccessMask.Write Or AccessMask.Read Or AccessMask.Create
                             blnFound = True
                         End If
                     End If
@@ -541,7 +541,7 @@ Namespace UI.Pages
 
                 ' Everyone as writer gets ListRead Or ReadWrite, the exact mask OnLoad tests for
                 ' to reselect the first writer option.
-                If Not blnFound Then colAccess.Add(New AccessControlEntry(Nothing, UserManager.Everyone.ID, AccessMask.Read Or AccessMask.Write))
+                If Not blnFound Then colAccess.Add(New AccessControlEntry(Nothing, UserManager.Everyone.ID, AccessMask.Read Or AccessMask.Write Or AccessMask.Create))
             End If
 
             '' Readers
