@@ -7,7 +7,9 @@
 </head>
 <body>
 <form id="form1" runat="server">
-    <a id="anchorAdd" runat="server"></a>
+    <asp:Localize runat="server" Text="<%$ Resources:incentive, ImageAddress %>" /> <input type="text" id="txtImageUrl" value="http://" />
+    <asp:Localize runat="server" Text="<%$ Resources:incentive, AlternativeText %>" /> <input type="text" id="txtAlternativeText" />
+    <a id="anchorAdd" runat="server" href="#" onclick="window.parent.TextEditor_InsertImage(document.getElementById('txtImageUrl').value, document.getElementById('txtAlternativeText').value);window.parent.KillContextMenu();return false;"><asp:Localize runat="server" Text="<%$ Resources:incentive, Insert %>" /></a>
 </form>
 </body>
 </html>

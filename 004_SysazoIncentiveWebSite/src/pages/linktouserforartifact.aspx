@@ -12,8 +12,10 @@
     <asp:Panel ID="pnlSearch" runat="server"></asp:Panel>
     <incentive:TextBox ID="txtQuery" runat="server"></incentive:TextBox>
     <asp:LinkButton ID="lnkSearch" runat="server" Text="<%$ Resources:incentive, Search %>"></asp:LinkButton>
+    <div id="divResultItems"><ul>
     <incentive:Repeater ID="repItems" runat="server"><ItemTemplate><li><a id="anchorItem" runat="server"></a></li></ItemTemplate></incentive:Repeater>
     <li id="liNoResult" runat="server"></li>
+    </ul></div>
     <asp:LinkButton ID="lnkPrevious" runat="server" OnClick="Navigate_OnClick" Text="&lt;"></asp:LinkButton>
     <asp:LinkButton ID="lnkNext" runat="server" OnClick="Navigate_OnClick" Text="&gt;"></asp:LinkButton>
 </form>

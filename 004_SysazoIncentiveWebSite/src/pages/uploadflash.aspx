@@ -8,7 +8,7 @@
 <body>
 <form id="form1" runat="server">
     <asp:ScriptManager ID="ctlSM" runat="server"></asp:ScriptManager>
-    <asp:Localize ID="Localize1" runat="server"></asp:Localize>
+    <asp:Localize ID="Localize1" runat="server" Text="<%$ Resources:incentive, SelectFlashFile %>"></asp:Localize>
     <uc:Upload ID="ctlUpload" runat="server"></uc:Upload>
     <asp:TextBox ID="txtDescription" runat="server"></asp:TextBox>
     <asp:LinkButton ID="lnkUpload" runat="server"></asp:LinkButton>

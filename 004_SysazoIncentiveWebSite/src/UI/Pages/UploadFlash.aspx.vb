@@ -64,6 +64,15 @@ Namespace UI.Pages
 
         uplFile.SaveAs(strWorkFile, True)
 
+        ' Handed to the editor as AttachFile does; the file is stored with the page when it is saved.
+        Me.Page.ClientScript.RegisterClientScriptBlock(Me.GetType, "insertflashscript",
+            String.Format("window.parent.TextEditor_InsertUploadedImageAsLink('{0}', '{1}', '{2}', '{3}', {4}, '', '{5}');Rebind();",
+                          PathHelper.ToUrl(strWorkFile),
+                          strWorkGuid,
+                          uplFile.ContentType,
+                          txtDescription.Text.Replace("""", "").Replace("'", ""),
+                          uplFile.ContentLength,
+                          System.Web.HttpUtility.HtmlEncode(strFileName).Replace("""", "").Replace("'", "")), True)
 
     End Sub
 

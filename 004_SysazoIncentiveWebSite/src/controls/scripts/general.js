@@ -78,3 +78,30 @@ var shortcut = {
         if (document.addEventListener) document.addEventListener('keydown', handler, false); else document.attachEvent('onkeydown', handler);
     }
 };
+
+// The edit page sets window.onbeforeunload to this and its question in hdnOnLeaveMessage: asks before
+// leaving unsaved changes, unless the page's save or cancel set Global_IsDirtyOverride.
+var Global_IsDirtyOverride = false;
+function Global_ConfirmLeave() {
+    var message = document.getElementById('hdnOnLeaveMessage');
+    if (Global_IsDirty && !Global_IsDirtyOverride && message) return message.value;
+}
+
+// Run by a dialog that handed its result to the editor (AttachFile, UploadFlash): empties its text fields
+// for the next one, once the page is loaded.
+function Rebind() {
+    if (document.readyState == 'loading') {
+        document.addEventListener('DOMContentLoaded', Rebind, false);
+        return;
+    }
+    var inputs = document.getElementsByTagName('input');
+    for (var i = 0; i < inputs.length; i++) {
+        if (inputs[i].type == 'text') inputs[i].value = '';
+    }
+}
+
+// Run on loading a dialog with a result list (LinkToUserForArtifact in Internet Explorer): shows the list.
+function StartupScript(id) {
+    var list = document.getElementById(id);
+    if (list) list.style.display = '';
+}
