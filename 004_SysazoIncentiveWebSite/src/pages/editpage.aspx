@@ -6,6 +6,7 @@
     <ajax:TextBoxWatermarkExtender ID="wm" runat="server" TargetControlID="txtName"></ajax:TextBoxWatermarkExtender>
     <asp:TextBox ID="txtName" runat="server"></asp:TextBox>
     <incentive:CustomPageContainer ID="ctlCustomPageContainer" runat="server"></incentive:CustomPageContainer>
+    <incentive:ContextMenu ID="ctlContextMenu" runat="server"></incentive:ContextMenu>
     <ajax:TextBoxWatermarkExtender ID="wmTags" runat="server" TargetControlID="txtTags"></ajax:TextBoxWatermarkExtender>
     <asp:TextBox ID="txtTags" runat="server"></asp:TextBox>
     <asp:LinkButton ID="lnkSuggestTags" runat="server"></asp:LinkButton>
