@@ -1,7 +1,9 @@
 Imports System.Web.UI
 Imports Telerik.Web.UI
+Imports Sysazo.Incentive.Collections
 Imports Sysazo.Incentive.Logic
 Imports Sysazo.Incentive.Model
+Imports Sysazo.Incentive.Web.Helper
 Imports Sysazo.Incentive.Web.UI.Managers
 
 Namespace UI.Controls
@@ -96,6 +98,43 @@ Namespace UI.Controls
                 m_colDocks.Add(objDock.UniqueName)
                 If Not IsReadOnly Then m_objManager.CreateSaveStateTrigger(objDock, objPanel)
             Next
+            If IsReadOnly Then Return
+            ' controls/scripts/widgets.js defines SetHandleDock, the docks' OnClientInitialize.
+            ScriptManager.RegisterClientScriptInclude(Page, GetType(WidgetFrame), "widgetscript", PathHelper.RootUrl & "controls/scripts/widgets.js")
+            AddPendingWidgets(objTab, objPanel, colZones(0))
+        End Sub
+
+        ''' <summary>
+        ''' Adds the current user's pending widgets for this page and tab (AddWidget keeps them in the
+        ''' profile attribute "addfeed" as ":page,tab id,widget id,type") through the manager, and
+        ''' clears them. "addwidget" names a widget of widgets.xml; another type names the widget after
+        ''' "add" ("addfeedpackage": "feedpackage") and the ID is the content's slug. An entry whose
+        ''' widget is not defined is dropped. The client script of AddDock docks each new widget and
+        ''' posts its place back, which saves it.
+        ''' </summary>
+        Private Sub AddPendingWidgets(ByVal Tab As WidgetTab, ByVal Panel As UpdatePanel, ByVal Zone As RadDockZone)
+            Dim objProfile As Model.Content = UserManager.CurrentUser.Profile
+            If objProfile Is Nothing OrElse String.IsNullOrEmpty(objProfile.Attributes("addfeed")) Then Return
+            Dim strPrefix As String = String.Format("{0},{1},", PageName, Tab.ID)
+            Dim strLeft As String = String.Empty
+            For Each strEntry As String In objProfile.Attributes("addfeed").Split(New Char() {":"c}, StringSplitOptions.RemoveEmptyEntries)
+                If Not strEntry.StartsWith(strPrefix) Then
+                    strLeft &= ":" & strEntry
+                    Continue For
+                End If
+                Dim arrEntry As String() = strEntry.Split(","c)
+                Dim strWidget As String = arrEntry(2)
+                Dim objAttributes As New AttributeDictionary()
+                If arrEntry(3) <> "addwidget" Then
+                    strWidget = arrEntry(3).Substring(3)
+                    objAttributes("slug") = arrEntry(2)
+                End If
+                If m_objManager.Get(strWidget) IsNot Nothing Then m_objManager.AddDock(Panel, Zone, strWidget, Tab.ID, Page, objAttributes)
+            Next
+            If strLeft = objProfile.Attributes("addfeed") Then Return
+            objProfile.Attributes("addfeed") = strLeft
+            ContentManager.SetAttributes(objProfile)
+            UserManager.ClearCache(UserManager.CurrentUser.Username)
         End Sub
 
         Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
