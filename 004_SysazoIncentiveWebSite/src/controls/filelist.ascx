@@ -6,7 +6,7 @@
     <div id="divNewFile" runat="server" class="newfile" style="display:none">
         <uc:Upload ID="ctlUpload" runat="server" />
         <asp:TextBox ID="txtDescription" runat="server" />
-        <asp:CheckBox ID="chkUncompress" runat="server" />
+        <asp:CheckBox ID="chkUncompress" runat="server" Text="Unpack zip files" />
         <asp:LinkButton ID="lnkUploadFile" runat="server" Text="<%$ Resources:incentive, Upload %>" />
         <a id="anchorCancel" runat="server" href="#"><asp:Localize ID="locCancel" runat="server" Text="<%$ Resources:incentive, Cancel %>" /></a>
     </div>

@@ -1,13 +1,13 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="Sysazo.Incentive.Web.Site.UI.Pages.EditFeed" MasterPageFile="~/masterpages/site.master" %>
 <asp:Content ContentPlaceHolderID="ctlTopPH" runat="server">
     <incentive:FormBody ID="ctlForm" runat="server">
-        <incentive:FormBodyItem ID="lblFilter" runat="server">
+        <incentive:FormBodyItem ID="lblFilter" runat="server" Text="Title, description, tags and filter">
             <asp:TextBox ID="txtTitle" runat="server"></asp:TextBox>
             <asp:TextBox ID="txtSummary" runat="server"></asp:TextBox>
             <asp:TextBox ID="txtTags" runat="server"></asp:TextBox>
             <asp:TextBox ID="txtFilter" runat="server"></asp:TextBox>
         </incentive:FormBodyItem>
-        <incentive:FormBodyItem ID="FormBodyItem1" runat="server">
+        <incentive:FormBodyItem ID="FormBodyItem1" runat="server" Text="Feeds">
             <incentive:Repeater ID="rptFeeds" runat="server"><ItemTemplate><div><incentive:Label ID="lblTitle" runat="server" /> <a id="lnkFeed" runat="server"></a> <incentive:TextBox ID="txtFilter" runat="server" OnTextChanged="txtFilter_TextChanged" /> <incentive:ImageButton ID="btnDelete" runat="server" OnCommand="RemoveFeed_Command" /></div></ItemTemplate></incentive:Repeater>
             <div id="divNoFeeds" runat="server"></div>
             <asp:TextBox ID="txtSearch" runat="server"></asp:TextBox>

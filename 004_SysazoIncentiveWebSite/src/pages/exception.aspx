@@ -15,7 +15,7 @@
     <div id="divSendBody" runat="server"></div>
     <asp:Localize ID="Localize1" runat="server"></asp:Localize>
     <incentive:TextBox ID="txtFeedback" runat="server"></incentive:TextBox>
-    <asp:LinkButton ID="btnSendReport" runat="server"></asp:LinkButton>
+    <asp:LinkButton ID="btnSendReport" runat="server" Text="Send report"></asp:LinkButton>
 </form>
 </body>
 </html>

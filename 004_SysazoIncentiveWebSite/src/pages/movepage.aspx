@@ -2,17 +2,17 @@
 <asp:Content ContentPlaceHolderID="ctlTopPH" runat="server">
     <incentive:FormBody ID="ctlForm" runat="server">
         <asp:UpdatePanel ID="ctlUpd1" runat="server" UpdateMode="Conditional"><ContentTemplate></ContentTemplate></asp:UpdatePanel>
-        <incentive:FormBodyItem ID="lblAction" runat="server">
-            <incentive:RadioButton ID="radMove" runat="server" GroupName="action" AutoPostBack="true" OnCheckedChanged="MoveOrCopy_CheckedChanged"></incentive:RadioButton>
-            <incentive:RadioButton ID="radCopy" runat="server" GroupName="action" AutoPostBack="true" OnCheckedChanged="MoveOrCopy_CheckedChanged"></incentive:RadioButton>
+        <incentive:FormBodyItem ID="lblAction" runat="server" Text="Action">
+            <incentive:RadioButton ID="radMove" runat="server" Text="Move" GroupName="action" AutoPostBack="true" OnCheckedChanged="MoveOrCopy_CheckedChanged"></incentive:RadioButton>
+            <incentive:RadioButton ID="radCopy" runat="server" Text="Copy" GroupName="action" AutoPostBack="true" OnCheckedChanged="MoveOrCopy_CheckedChanged"></incentive:RadioButton>
         </incentive:FormBodyItem>
-        <incentive:FormBodyItem ID="lblCopySubPages" runat="server">
+        <incentive:FormBodyItem ID="lblCopySubPages" runat="server" Text="Copy sub pages">
             <incentive:TFSelector ID="ctlCopySubPages" runat="server"></incentive:TFSelector>
         </incentive:FormBodyItem>
-        <incentive:FormBodyItem ID="lblResetAccess" runat="server">
+        <incentive:FormBodyItem ID="lblResetAccess" runat="server" Text="Reset access">
             <incentive:TFSelector ID="ctlResetAccess" runat="server"></incentive:TFSelector>
         </incentive:FormBodyItem>
-        <incentive:FormBodyItem ID="lblSelectDestination" runat="server">
+        <incentive:FormBodyItem ID="lblSelectDestination" runat="server" Text="Destination">
             <incentive:Panel ID="pnlSearch" runat="server"></incentive:Panel>
             <ajax:TextBoxWatermarkExtender ID="wm" runat="server" TargetControlID="txtQuery"></ajax:TextBoxWatermarkExtender>
             <incentive:TextBox ID="txtQuery" runat="server"></incentive:TextBox>

@@ -10,6 +10,6 @@
         <incentive:Button ID="btnCancel" runat="server" Text="<%$ Resources:incentive, Cancel %>"></incentive:Button>
         <incentive:AnchorButton ID="btnRestore" runat="server" Text="<%$ Resources:incentive, RestoreSelectedItems %>"></incentive:AnchorButton>
         <incentive:AnchorButton ID="btnDelete" runat="server" Text="<%$ Resources:incentive, Delete %>"></incentive:AnchorButton>
-        <incentive:AnchorButton ID="btnDeleteAll" runat="server"></incentive:AnchorButton>
+        <incentive:AnchorButton ID="btnDeleteAll" runat="server" Text="Delete all"></incentive:AnchorButton>
     </incentive:FormBody>
 </asp:Content>

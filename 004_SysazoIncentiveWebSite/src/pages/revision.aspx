@@ -5,13 +5,13 @@
         <asp:Literal ID="lblCreatedby" runat="server"></asp:Literal>
         <table><tr id="trChangeDescription" runat="server"><td></td></tr></table>
         <asp:Literal ID="lblChangeDescription" runat="server"></asp:Literal>
-        <incentive:FormBodyItem ID="lblTitle" runat="server">
+        <incentive:FormBodyItem ID="lblTitle" runat="server" Text="Title">
             <asp:Label ID="txtTitle" runat="server"></asp:Label>
         </incentive:FormBodyItem>
-        <incentive:FormBodyItem ID="lblSummary" runat="server">
+        <incentive:FormBodyItem ID="lblSummary" runat="server" Text="Description">
             <asp:Label ID="txtSummary" runat="server"></asp:Label>
         </incentive:FormBodyItem>
-        <incentive:FormBodyItem ID="lblBody" runat="server">
+        <incentive:FormBodyItem ID="lblBody" runat="server" Text="Content">
             <asp:Label ID="txtBody" runat="server"></asp:Label>
         </incentive:FormBodyItem>
         <incentive:Button ID="btnRollback" runat="server" Text="<%$ Resources:incentive, RollbackVersion %>"></incentive:Button>

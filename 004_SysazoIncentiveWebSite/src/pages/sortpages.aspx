@@ -1,7 +1,7 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="Sysazo.Incentive.Web.Site.UI.Pages.SortPages" MasterPageFile="~/masterpages/site.master" %>
 <asp:Content ContentPlaceHolderID="ctlTopPH" runat="server">
     <incentive:FormBody ID="ctlForm" runat="server">
-        <incentive:FormBodyItem ID="ctlSort" runat="server">
+        <incentive:FormBodyItem ID="ctlSort" runat="server" Text="Sort order">
             <incentive:ListBox ID="lstSort" runat="server"></incentive:ListBox>
             <incentive:ToolbarLink ID="anchorUp" runat="server" Text="&#9650;" OnClientClick="SortPages_Move(-1);return false;"></incentive:ToolbarLink>
             <incentive:ToolbarLink ID="anchorDown" runat="server" Text="&#9660;" OnClientClick="SortPages_Move(1);return false;"></incentive:ToolbarLink>
