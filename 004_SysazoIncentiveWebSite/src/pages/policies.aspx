@@ -2,12 +2,12 @@
 <asp:Content ContentPlaceHolderID="ctlTopPH" runat="server">
     <asp:UpdatePanel ID="ctlUpd1" runat="server" UpdateMode="Conditional"><ContentTemplate></ContentTemplate></asp:UpdatePanel>
     <incentive:FormBody ID="ctlForm" runat="server">
-        <incentive:FormBodyItem ID="lblUserGroups" runat="server">
+        <incentive:FormBodyItem ID="lblUserGroups" runat="server" Text="User groups">
             <incentive:ListBox ID="lstUserGroups" runat="server" AutoPostBack="true"></incentive:ListBox>
-            <asp:LinkButton ID="btnAdd" runat="server"></asp:LinkButton>
-            <asp:LinkButton ID="btnRemove" runat="server"></asp:LinkButton>
+            <asp:LinkButton ID="btnAdd" runat="server" Text="Add group" OnClientClick="Global_ShowPopup('divSearchContainer', null, 'divBackgroundDimmer', 10);return false;"></asp:LinkButton>
+            <asp:LinkButton ID="btnRemove" runat="server" Text="Remove group"></asp:LinkButton>
         </incentive:FormBodyItem>
-        <incentive:FormBodyItem ID="lblPolicies" runat="server">
+        <incentive:FormBodyItem ID="lblPolicies" runat="server" Text="Policies">
             <incentive:CheckBoxList ID="chkPolicies" runat="server"></incentive:CheckBoxList>
         </incentive:FormBodyItem>
         <incentive:Button ID="btnSave" runat="server" Text="<%$ Resources:incentive, Save %>"></incentive:Button>
@@ -15,6 +15,6 @@
         <asp:Literal ID="lblHeader" runat="server"></asp:Literal>
         <div id="divClose" runat="server"></div>
         <asp:Localize ID="locClose" runat="server"></asp:Localize>
-        <uc:UserPicker ID="ctlUserPicker" runat="server"></uc:UserPicker>
+        <uc:UserPicker ID="ctlUserPicker" runat="server" DisableUserSearch="true"></uc:UserPicker>
     </incentive:FormBody>
 </asp:Content>

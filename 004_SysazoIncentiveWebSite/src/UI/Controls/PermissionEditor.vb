@@ -62,7 +62,9 @@ Namespace UI.Controls
         Protected Overrides Sub CreateChildControls()
             m_plhItems = New PlaceHolder()
             m_plhItems.ID = "plhItems"
+            Controls.Add(New LiteralControl("<table class=""permissions""><tr><th></th><th>Read</th><th>Modify</th><th>Create</th><th>Delete</th><th>Administer</th></tr>"))
             Controls.Add(m_plhItems)
+            Controls.Add(New LiteralControl("</table><a href=""#"" onclick=""Global_ShowPopup('divSearchContainer', null, 'divBackgroundDimmer', 10);return false;"">Add users or groups</a>"))
 
             Dim ctlPicker As UserPicker = CType(Page.LoadControl("~/controls/userpicker.ascx"), UserPicker)
             ctlPicker.ID = "ctlUserPicker"
