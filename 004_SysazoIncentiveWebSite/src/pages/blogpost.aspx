@@ -15,6 +15,7 @@
     <div id="divSummary" runat="server"></div>
     <div id="divContent" runat="server"></div>
     <uc:Comments ID="ctlComments" runat="server"></uc:Comments>
+    <uc:LinkBacks ID="ctlLinkBacks" runat="server"></uc:LinkBacks>
     <uc:Related ID="ctlRelated" runat="server"></uc:Related>
     <uc:FileList ID="ctlFiles" runat="server"></uc:FileList>
     <uc:WidgetSingleFrame ID="ctlFrame" runat="server"></uc:WidgetSingleFrame>
