@@ -111,6 +111,18 @@ Partial Class TagView
 
     End Sub
 
+    Private Sub btnSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSave.Click
+        Dim objContent As Content = ContentManager.Get(Me.ContentID)
+        objContent.Tags = PageHelper.GetTags(txtTags.Text)
+        ContentManager.Update(objContent, False)
+        pnl1.Visible = False
+        LoadTags(objContent)
+    End Sub
+
+    Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCancel.Click
+        pnl1.Visible = False
+    End Sub
+
 #End Region
 
 #Region " Public Methods "
