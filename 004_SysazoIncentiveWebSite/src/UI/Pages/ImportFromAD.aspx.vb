@@ -102,7 +102,7 @@ Partial Public Class ImportFromAD
 
         ' Makes the #selector checkbox tick or untick every chkUserName box in the results at
         ' once.
-        strScript.AppendLine(ChrW(36) & "('#selector').click(function() {")
+        strScript.AppendLine(ChrW(36) & "(document).on('click', '#selector', function() {")
         strScript.AppendLine("    var checked_status = this.checked;")
         strScript.AppendLine("    " & ChrW(36) & "('input[name=chkUserName]').each(function() {")
         strScript.AppendLine("        this.checked = checked_status;")
