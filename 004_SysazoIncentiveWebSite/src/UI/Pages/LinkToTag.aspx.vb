@@ -42,10 +42,10 @@ Namespace UI.Pages
         m_intID = objContent.ID
       End If
 
-      ctrlTagCloud.OnClientClick = "window.parent.TextEditor_InsertLinkToTag('{0}', " & ctlTarget.SelectedIndex & ");"
 
       If Not Page.IsPostBack Then
           ctlTarget.SelectedIndex = 0
+          ctrlTagCloud.OnClientClick = "window.parent.TextEditor_InsertLinkToTag('{0}', " & ctlTarget.SelectedIndex & ");"
           LoadTags()
       End If
 
