@@ -3,15 +3,14 @@
     <div id="divHeader" runat="server"></div>
     <table id="tblNav" runat="server"></table>
     <a id="anchorPrevious" runat="server"></a>
-    <a id="anchorHome" runat="server"></a>
+    <a id="anchorHome" runat="server">Blog home</a>
     <a id="anchorNext" runat="server"></a>
     <asp:UpdatePanel ID="UpdatePanel2" runat="server" UpdateMode="Conditional"><ContentTemplate></ContentTemplate></asp:UpdatePanel>
     <asp:Literal ID="litTitle" runat="server"></asp:Literal>
     <asp:PlaceHolder ID="divByline" runat="server"></asp:PlaceHolder>
     <uc:Likes ID="ctlLikes" runat="server"></uc:Likes>
     <uc:TagView ID="ctlTags" runat="server"></uc:TagView>
-    <div id="workingcopy" runat="server"></div>
-    <a id="draftlink" runat="server"></a>
+    <div id="workingcopy" runat="server" visible="false"><a id="draftlink" runat="server">Edit the draft</a></div>
     <div id="divSummary" runat="server"></div>
     <div id="divContent" runat="server"></div>
     <uc:Comments ID="ctlComments" runat="server"></uc:Comments>

@@ -7,8 +7,7 @@
     <uc:Likes ID="ctlLikes" runat="server"></uc:Likes>
     <uc:TagView ID="ctlTags" runat="server"></uc:TagView>
     <a id="commentCount" runat="server"></a>
-    <div id="workingcopy" runat="server"></div>
-    <a id="draftlink" runat="server"></a>
+    <div id="workingcopy" runat="server" visible="false"><a id="draftlink" runat="server">Edit the draft</a></div>
     <div id="desc" runat="server"></div>
     <div id="body" runat="server"></div>
     <div id="functions" runat="server"></div>
