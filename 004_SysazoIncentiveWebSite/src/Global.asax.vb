@@ -21,6 +21,9 @@ Public Class Global_asax
         {"^search/rss/([^/?]+)/?(\?|$)", "rss.ashx?action=all&target=search&deep=1&id=$1"}, _
         {"^search/rss/?(\?|$)", "rss.ashx?action=all&target=search"}, _
         {"^search/?(\?|$)", "pages/searchresult.aspx"}, _
+        {"^search/([0-9]+)/(post|article|comment)/?(\?|$)", "pages/searchresult.aspx?userid=$1&type=$2"}, _
+        {"^search/([^/?]+)/([^/?]+)/([0-9]+-[dm])/?(\?|$)", "pages/searchresult.aspx?parent=$1&filter=$2&fromdate=$3"}, _
+        {"^search/([^/?]+)/([0-9]+-[dm])/?(\?|$)", "pages/searchresult.aspx?parent=$1&fromdate=$2"}, _
         {"^search/([^/?]+)/(wiki|blog|feed|user)/([^/?]*)/?(\?|$)", "pages/searchresult.aspx?parent=$1&type=$2&filter=$3"}, _
         {"^search/([^/?]+)/([^/?]+)/?(\?|$)", "pages/searchresult.aspx?parent=$1&filter=$2"}, _
         {"^search/([^/?]+)/?(\?|$)", "pages/searchresult.aspx?parent=$1"}, _
@@ -30,6 +33,7 @@ Public Class Global_asax
         {"^wiki/([^/?]+)/info/rss/?(\?|$)", "rss.ashx?action=revisions&id=$1"}, _
         {"^wiki/([^/?]+)/info/([0-9]+)/?(\?|$)", "pages/revision.aspx?id=$1&revisionid=$2"}, _
         {"^wiki/([^/?]+)/info/?(\?|$)", "pages/info.aspx?id=$1"}, _
+        {"^wiki/([^/?]+)/compare/([0-9]+)/([0-9]+)/?(\?|$)", "pages/revisioncompare.aspx?id=$1&revisionleft=$2&revisionright=$3"}, _
         {"^(wiki|post)/([^/?]+)/comments/rss/?(\?|$)", "rss.ashx?action=comments&target=$1&id=$2"}, _
         {"^blog/rss/?(\?|$)", "rss.ashx?action=blog&target=blog"}, _
         {"^blog/comments/rss/?(\?|$)", "rss.ashx?action=comments&target=blog"}, _
@@ -37,14 +41,18 @@ Public Class Global_asax
         {"^blog/([^/?]+)/rss/?(\?|$)", "rss.ashx?action=blog&target=blog&id=$1"}, _
         {"^feed/([^/?]+)/rss/?(\?|$)", "rss.ashx?action=feeds&id=$1"}, _
         {"^wiki/([^/?]+)/?(\?|$)", "pages/default.2.aspx?id=$1"}, _
+        {"^blog/([^/?]+)/([0-9]{6})/([0-9]+)/?(\?|$)", "pages/blogpage.aspx?id=$1&month=$2&pageindex=$3"}, _
+        {"^blog/([^/?]+)/([0-9]{4})/([0-9]+)/?(\?|$)", "pages/blogpage.aspx?id=$1&year=$2&pageindex=$3"}, _
+        {"^blog/([^/?]+)/([0-9]+)/?(\?|$)", "pages/blogpage.aspx?id=$1&pageindex=$2"}, _
         {"^blog/([^/?]+)/?(\?|$)", "pages/blogpage.aspx?id=$1"}, _
         {"^post/([^/?]+)/?(\?|$)", "pages/blogpost.aspx?id=$1"}, _
         {"^feed/([^/?]+)/?(\?|$)", "pages/feedpage.aspx?id=$1"}, _
         {"^user/([^/?]+)/?(\?|$)", "pages/default.aspx?profileslug=$1"}, _
         {"^user/?(\?|$)", "pages/default.aspx"}, _
         {"^file/([^/?]+)/?(\?|$)", "file.ashx?slug=$1"}, _
-        {"^wiki/?(\?|$)", "pages/searchresult.aspx?type=wiki"}, _
+        {"^wiki/?(\?|$)", "pages/searchresult.aspx?parent=wiki"}, _
         {"^blog/?(\?|$)", "pages/blogstart.aspx"}, _
+        {"^browseblogs/?(\?|$)", "pages/searchresult.aspx?parent=all&filter=B"}, _
         {"^feeds/?(\?|$)", "pages/searchresult.aspx?type=feed"}, _
         {"^widgets/?(\?|$)", "pages/widgets.aspx"}, _
         {"^settings/?(\?|$)", "pages/settings.aspx"}}

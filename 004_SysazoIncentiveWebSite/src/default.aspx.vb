@@ -23,6 +23,11 @@ Partial Public Class _default
         If _LanguageID.Length > 2 Then
             _LanguageID = _LanguageID.Substring(0, 2)
         End If
+
+        ' A signed-in user's start page (stored by setstartpage.aspx) takes the place of the search page.
+        If Request.IsAuthenticated AndAlso UserManager.CurrentUser.Profile IsNot Nothing AndAlso Not String.IsNullOrEmpty(UserManager.CurrentUser.Profile.Attributes("startpage")) Then
+            Response.Redirect("~/" & UserManager.CurrentUser.Profile.Attributes("startpage"))
+        End If
     End Sub
 
 End Class

@@ -134,4 +134,43 @@ Public Class SiteTests
         Assert.Null(objHelper.Get())
     End Sub
 
+    ''' <summary>
+    ''' Global.asax's route table, run as on a request: the addresses the pages build reach the
+    ''' page and the list they name (compare, browse blogs, blog paging, a user's content, the wiki
+    ''' and feeds menu, advanced search's filters and dates).
+    ''' </summary>
+    <Theory>
+    <InlineData("wiki/start/compare/2/1", "pages/revisioncompare.aspx?id=start&revisionleft=2&revisionright=1")>
+    <InlineData("browseblogs?q=cats", "pages/searchresult.aspx?parent=all&filter=B&q=cats")>
+    <InlineData("blog/diary/3", "pages/blogpage.aspx?id=diary&pageindex=3")>
+    <InlineData("blog/diary/202401/1", "pages/blogpage.aspx?id=diary&month=202401&pageindex=1")>
+    <InlineData("blog/diary/2024/1", "pages/blogpage.aspx?id=diary&year=2024&pageindex=1")>
+    <InlineData("blog/diary", "pages/blogpage.aspx?id=diary")>
+    <InlineData("search/7/post", "pages/searchresult.aspx?userid=7&type=post")>
+    <InlineData("wiki", "pages/searchresult.aspx?parent=wiki")>
+    <InlineData("feeds", "pages/searchresult.aspx?type=feed")>
+    <InlineData("search/all/AB?q=x", "pages/searchresult.aspx?parent=all&filter=AB&q=x")>
+    <InlineData("search/wiki/AC/1-m?q=x", "pages/searchresult.aspx?parent=wiki&filter=AC&fromdate=1-m&q=x")>
+    <InlineData("search/all/7-d?q=x", "pages/searchresult.aspx?parent=all&fromdate=7-d&q=x")>
+    Public Sub Routes_LeadEachAddressToItsPage(ByVal Url As String, ByVal Target As String)
+        Dim arrParts() As String = (Url & "?").Split("?"c)
+        Dim objApplication As New Global_asax()
+        Dim objContext As New HttpContext(New Hosting.SimpleWorkerRequest("default.aspx", arrParts(1), New StringWriter()))
+        ' The whole address as the site's host hands it over (no path info).
+        objContext.RewritePath("~/" & arrParts(0), "", arrParts(1))
+        GetType(HttpApplication).GetField("context", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(objApplication, objContext)
+        ' Mono's HttpApplication hands out its Request only once an application factory has started it.
+        Dim objFactory As Reflection.FieldInfo = GetType(HttpApplication).Assembly.GetType("System.Web.HttpApplicationFactory").GetField("theFactory", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic)
+        Dim objOldFactory As Object = objFactory.GetValue(Nothing)
+        objFactory.SetValue(Nothing, Activator.CreateInstance(objFactory.FieldType, True))
+        objFactory.FieldType.GetField("app_start_needed", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(objFactory.GetValue(Nothing), False)
+        Try
+            GetType(Global_asax).GetMethod("Application_BeginRequest", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(objApplication, New Object() {objApplication, EventArgs.Empty})
+        Finally
+            objFactory.SetValue(Nothing, objOldFactory)
+        End Try
+
+        Assert.Equal(Target, objContext.Request.FilePath.Substring(1) & "?" & objContext.Request.QueryString.ToString())
+    End Sub
+
 End Class

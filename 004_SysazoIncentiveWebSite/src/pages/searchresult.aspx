@@ -19,9 +19,9 @@
     <li id="liComments" runat="server"></li>
     <li id="liFiles" runat="server"></li>
     <li id="liUsers" runat="server"></li>
-    <a id="top10" runat="server"></a>
-    <a id="top25" runat="server"></a>
-    <a id="top50" runat="server"></a>
+    <a id="top10" runat="server">10</a>
+    <a id="top25" runat="server">25</a>
+    <a id="top50" runat="server">50</a>
     <asp:Literal ID="lblResultCount" runat="server"></asp:Literal>
     <a id="lnkPrevTop" runat="server">&lt;</a>
     <a id="lnkNextTop" runat="server">&gt;</a>
@@ -33,9 +33,9 @@
     <incentive:Repeater ID="repExternalIndex" runat="server"><HeaderTemplate><dl></HeaderTemplate><ItemTemplate><dt id="repDT" runat="server"><a id="repAnchor" runat="server"></a></dt></ItemTemplate><FooterTemplate></dl></FooterTemplate></incentive:Repeater>
     <p id="pNotFound" runat="server"></p>
     <p id="pCreateNew" runat="server"></p>
-    <a id="btm10" runat="server"></a>
-    <a id="btm25" runat="server"></a>
-    <a id="btm50" runat="server"></a>
+    <a id="btm10" runat="server">10</a>
+    <a id="btm25" runat="server">25</a>
+    <a id="btm50" runat="server">50</a>
     <asp:Literal ID="lblSpaceInfo2" runat="server"></asp:Literal>
     <a id="lnkPrevBtm" runat="server">&lt;</a>
     <a id="lnkNextBtm" runat="server">&gt;</a>

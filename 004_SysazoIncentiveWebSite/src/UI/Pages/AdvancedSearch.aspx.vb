@@ -128,7 +128,7 @@ Namespace UI.Pages
 
             Response.Redirect(String.Format("{0}search{1}{2}{3}?q={4}", _
                    IncentiveConfiguration.Current.RootUrl, _
-                   radType.SelectedValue, _
+                   IIf(radType.SelectedValue <> "", radType.SelectedValue, "/all").ToString, _
                    GetFilter(), _
                    IIf(drpDate.SelectedValue <> "", "/" & drpDate.SelectedValue, "").ToString, _
                    Server.UrlEncode(objQuery.ToString.TrimStart(" "c))))

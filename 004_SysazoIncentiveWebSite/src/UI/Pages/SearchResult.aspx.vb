@@ -325,6 +325,7 @@ Namespace UI.Pages
 
         Private Sub PrepareSearch(ByVal intPageIndex As Integer)
             m_objQuery = ContentHelper.PrepareSearch(Request.QueryString("q"), Request.QueryString("parent"), Request.QueryString("filter"), Request.QueryString("fromdate"))
+            If Request.QueryString("type") = "feed" Then m_objQuery.ContentType = Model.ContentType.FeedPackage
 
             Dim strCount As String = Request.QueryString("t")
             Dim intCount As Integer = m_objQuery.Count
