@@ -4,7 +4,7 @@
     <incentive:FormBody ID="ctlForm" runat="server">
         <incentive:FormBodyItem ID="lblUserGroups" runat="server" Text="User groups">
             <incentive:ListBox ID="lstUserGroups" runat="server" AutoPostBack="true"></incentive:ListBox>
-            <asp:LinkButton ID="btnAdd" runat="server" Text="Add group" OnClientClick="Global_ShowPopup('divSearchContainer', null, 'divBackgroundDimmer', 10);return false;"></asp:LinkButton>
+            <asp:LinkButton ID="btnAdd" runat="server" Text="Add group"></asp:LinkButton>
             <asp:LinkButton ID="btnRemove" runat="server" Text="Remove group"></asp:LinkButton>
         </incentive:FormBodyItem>
         <incentive:FormBodyItem ID="lblPolicies" runat="server" Text="Policies">

@@ -7,6 +7,9 @@ var Global_Dimmer = null;
 function Global_ShowPopup(id, anchor, dimmerId, zIndex) {
     Global_ClosePopup();
     Global_Popup = document.getElementById(id);
+    // A script block of the server can run before the page's body is there: it opens once loaded.
+    if (!Global_Popup && document.readyState == 'loading')
+        document.addEventListener('DOMContentLoaded', function () { Global_ShowPopup(id, anchor, dimmerId, zIndex); });
     if (!Global_Popup) return false;
     Global_Dimmer = dimmerId ? document.getElementById(dimmerId) : null;
     if (Global_Dimmer) Global_Dimmer.style.display = '';
