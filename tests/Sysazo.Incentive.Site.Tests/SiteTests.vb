@@ -173,4 +173,36 @@ Public Class SiteTests
         Assert.Equal(Target, objContext.Request.FilePath.Substring(1) & "?" & objContext.Request.QueryString.ToString())
     End Sub
 
+    ''' <summary>
+    ''' An entry that AddWidget stored for the frame's page and tab becomes a stored feed package widget
+    ''' with the package's slug; the entry of another page stays pending.
+    ''' </summary>
+    <Fact>
+    Public Sub WidgetFrame_AddsThePendingWidgetsOfItsTabAndClearsThem()
+        HttpContext.Current = New HttpContext(New Hosting.SimpleWorkerRequest("widgets.aspx", "", New StringWriter()))
+        WriteSettingsFile("widgets.xml", "<widgets><widget id=""feedpackage"" control=""~/public/widgets/feedpackage.ascx"" type=""widgets,search"" enable=""1"">" &
+            "<name lang=""en"" description=""Items of a feed package"">Feed package</name></widget></widgets>")
+        HttpRuntime.Cache.Remove("incentivewidgets_widgets")
+        Dim objUser As New User With {.ID = 7301, .Name = "Wes", .Username = "wes", .IsAdmin = True, .Groups = New List(Of UserGroup)}
+        SignIn(objUser)
+        Dim objProfile As New Profile With {.Title = "Wes", .Visible = True, .AllowedChildren = ContentType.Comment Or ContentType.File Or ContentType.Article}
+        ContentManager.Insert(objProfile, False)
+        objUser.ContentID = objProfile.ID
+        Dim objTab As WidgetTab = New Global.Sysazo.Incentive.Web.UI.Managers.WidgetUIManager("widgets").CreateTab("Start", 1, 3, "widgets", objUser.ID, Nothing)
+        objProfile.Attributes("addfeed") = String.Format(":widgets,{0},news,addfeedpackage:search,{0},other,addfeedpackage", objTab.ID)
+        ContentManager.SetAttributes(objProfile)
+
+        Dim objPage As New Global.System.Web.UI.Page()
+        Dim objForm As New Global.System.Web.UI.HtmlControls.HtmlForm()
+        objPage.Controls.Add(objForm)
+        objForm.Controls.Add(New Global.System.Web.UI.ScriptManager())
+        objForm.Controls.Add(New Global.Sysazo.Incentive.Web.Site.UI.Controls.WidgetFrame())
+        objPage.ProcessRequest(HttpContext.Current)
+
+        Dim objWidget As Model.Widget = Assert.Single(WidgetManager.GetWidgetsByTab(objTab.ID))
+        Assert.Equal("feedpackage", objWidget.WidgetID)
+        Assert.Equal("news", objWidget.Configuration("slug"))
+        Assert.Equal(String.Format(":search,{0},other,addfeedpackage", objTab.ID), ContentManager.Get(objProfile.ID).Attributes("addfeed"))
+    End Sub
+
 End Class
