@@ -174,14 +174,15 @@ Public Class SiteTests
     End Sub
 
     ''' <summary>
-    ''' An entry that AddWidget stored for the frame's page and tab becomes a stored feed package widget
-    ''' with the package's slug; the entry of another page stays pending.
+    ''' The entries that AddWidget stored for the frame's page and tab become stored widgets (a feed
+    ''' package, a blog) with the content's slug; the entry of another page stays pending.
     ''' </summary>
     <Fact>
     Public Sub WidgetFrame_AddsThePendingWidgetsOfItsTabAndClearsThem()
         HttpContext.Current = New HttpContext(New Hosting.SimpleWorkerRequest("widgets.aspx", "", New StringWriter()))
         WriteSettingsFile("widgets.xml", "<widgets><widget id=""feedpackage"" control=""~/public/widgets/feedpackage.ascx"" type=""widgets,search"" enable=""1"">" &
-            "<name lang=""en"" description=""Items of a feed package"">Feed package</name></widget></widgets>")
+            "<name lang=""en"" description=""Items of a feed package"">Feed package</name></widget>" &
+            "<widget id=""blog"" control=""~/public/widgets/blog.ascx"" type=""widgets,search"" enable=""1""><name lang=""en"" description=""Posts of a blog"">Blog</name></widget></widgets>")
         HttpRuntime.Cache.Remove("incentivewidgets_widgets")
         Dim objUser As New User With {.ID = 7301, .Name = "Wes", .Username = "wes", .IsAdmin = True, .Groups = New List(Of UserGroup)}
         SignIn(objUser)
@@ -189,7 +190,7 @@ Public Class SiteTests
         ContentManager.Insert(objProfile, False)
         objUser.ContentID = objProfile.ID
         Dim objTab As WidgetTab = New Global.Sysazo.Incentive.Web.UI.Managers.WidgetUIManager("widgets").CreateTab("Start", 1, 3, "widgets", objUser.ID, Nothing)
-        objProfile.Attributes("addfeed") = String.Format(":widgets,{0},news,addfeedpackage:search,{0},other,addfeedpackage", objTab.ID)
+        objProfile.Attributes("addfeed") = String.Format(":widgets,{0},news,addfeedpackage:search,{0},other,addfeedpackage:widgets,{0},diary,addblog", objTab.ID)
         ContentManager.SetAttributes(objProfile)
 
         Dim objPage As New Global.System.Web.UI.Page()
@@ -199,9 +200,12 @@ Public Class SiteTests
         objForm.Controls.Add(New Global.Sysazo.Incentive.Web.Site.UI.Controls.WidgetFrame())
         objPage.ProcessRequest(HttpContext.Current)
 
-        Dim objWidget As Model.Widget = Assert.Single(WidgetManager.GetWidgetsByTab(objTab.ID))
-        Assert.Equal("feedpackage", objWidget.WidgetID)
-        Assert.Equal("news", objWidget.Configuration("slug"))
+        Dim colWidgets As List(Of Model.Widget) = WidgetManager.GetWidgetsByTab(objTab.ID).OrderBy(Function(w) w.WidgetID).ToList()
+        Assert.Equal(2, colWidgets.Count)
+        Assert.Equal("blog", colWidgets(0).WidgetID)
+        Assert.Equal("diary", colWidgets(0).Configuration("slug"))
+        Assert.Equal("feedpackage", colWidgets(1).WidgetID)
+        Assert.Equal("news", colWidgets(1).Configuration("slug"))
         Assert.Equal(String.Format(":search,{0},other,addfeedpackage", objTab.ID), ContentManager.Get(objProfile.ID).Attributes("addfeed"))
     End Sub
 

@@ -1,6 +1,8 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="Sysazo.Incentive.Web.Site.UI.Pages.BlogPost" MasterPageFile="~/masterpages/site.master" %>
 <asp:Content ContentPlaceHolderID="ctlTopPH" runat="server">
     <div id="divHeader" runat="server"></div>
+    <incentive:Menu ID="ctlMenu" runat="server"></incentive:Menu>
+    <uc:PageTools ID="ctlTools" runat="server"></uc:PageTools>
     <table id="tblNav" runat="server"></table>
     <a id="anchorPrevious" runat="server"></a>
     <a id="anchorHome" runat="server">Blog home</a>

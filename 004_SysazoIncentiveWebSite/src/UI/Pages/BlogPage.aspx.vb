@@ -23,6 +23,8 @@ Namespace UI.Pages
 #Region " Controls "
 
         Protected WithEvents divHeader As HtmlGenericControl
+        Protected WithEvents ctlMenu As UI.Controls.Menu
+        Protected WithEvents ctlTools As UI.Controls.PageTools
         Protected WithEvents locH2 As Localize
         Protected WithEvents ancRssRecent As HtmlAnchor
         Protected WithEvents repPostings As UI.Controls.Repeater
@@ -60,6 +62,7 @@ Namespace UI.Pages
 
         Protected Overrides Sub OnInit(ByVal e As EventArgs)
             MyBase.OnInit(e)
+            ctlTools.MenuReference = ctlMenu
             If Request.QueryString("action") = "delete" Then
                 If ContentManager.HasAccess(CurrentContent.ID, AccessMask.Delete) Then
                     DeleteBlog()

@@ -14,6 +14,24 @@ Partial Public Class BlogPost
     Protected WithEvents divHeader As Global.System.Web.UI.HtmlControls.HtmlGenericControl
 
     '''<summary>
+    '''ctlMenu control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ctlMenu As Global.Sysazo.Incentive.Web.Site.UI.Controls.Menu
+
+    '''<summary>
+    '''ctlTools control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ctlTools As Global.Sysazo.Incentive.Web.Site.UI.Controls.PageTools
+
+    '''<summary>
     '''tblNav control.
     '''</summary>
     '''<remarks>

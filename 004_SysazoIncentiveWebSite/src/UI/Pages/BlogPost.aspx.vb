@@ -41,6 +41,7 @@ Partial Public Class BlogPost
 
     Protected Overrides Sub OnInit(ByVal e As System.EventArgs)
         MyBase.OnInit(e)
+        ctlTools.MenuReference = ctlMenu
 
         ' Load the working copy object for verification and ensure user access
         Dim _WorkingCopyHelper As New WorkingCopyHelper(CurrentContent, UserManager.CurrentUser)
