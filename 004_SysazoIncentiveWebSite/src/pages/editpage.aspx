@@ -35,11 +35,13 @@
         <incentive:Button ID="anchorSave" runat="server" UseSubmitBehavior="false" Text="<%$ Resources:incentive, Save %>"></incentive:Button>
         <incentive:Anchor ID="anchorCancelCD" runat="server" href="#" onclick="Global_ClosePopup();return false;">Cancel</incentive:Anchor>
     </div>
-    <asp:UpdatePanel ID="ctlUpdPreview" runat="server" UpdateMode="Conditional"><ContentTemplate></ContentTemplate></asp:UpdatePanel>
-    <asp:LinkButton ID="lnkClosePreview" runat="server" Text="Close" OnClientClick="Global_ClosePopup();return false;"></asp:LinkButton>
-    <div id="divTitle" runat="server"></div>
-    <div id="divDescription" runat="server"></div>
-    <div id="divBody" runat="server"></div>
+    <div id="divPreviewContainer" class="popup" style="display:none">
+        <asp:UpdatePanel ID="ctlUpdPreview" runat="server" UpdateMode="Conditional"><ContentTemplate></ContentTemplate></asp:UpdatePanel>
+        <asp:LinkButton ID="lnkClosePreview" runat="server" Text="Close" OnClientClick="Global_ClosePopup();return false;"></asp:LinkButton>
+        <div id="divTitle" runat="server"></div>
+        <div id="divDescription" runat="server"></div>
+        <div id="divBody" runat="server"></div>
+    </div>
     <uc:TagCloud ID="ctrlTagCloud" runat="server"></uc:TagCloud>
     <div id="divPublishDate" class="popup" style="display:none">
         <label>Publish from</label> <uc:DatePicker ID="ctlPublishDate" runat="server"></uc:DatePicker>

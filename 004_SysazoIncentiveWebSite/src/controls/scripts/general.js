@@ -58,6 +58,9 @@ function bubbleEvent(e) {
 
 function SetPreviewSize() {
     var preview = document.getElementById('divPreviewContainer');
+    // Run by a server script block before the page's body is there: it sizes once loaded.
+    if (!preview && document.readyState == 'loading')
+        document.addEventListener('DOMContentLoaded', SetPreviewSize);
     if (preview) {
         preview.style.width = Math.round(document.documentElement.clientWidth * 0.8) + 'px';
         preview.style.height = Math.round(document.documentElement.clientHeight * 0.8) + 'px';
