@@ -105,6 +105,7 @@ SELECT CONVERT(int, SCOPE_IDENTITY())");
             User fan = CreateUser(Unique("fan"), false);
             UserManager.CurrentUser = user;
             UserManager.InsertStatus(user.ID, "first");
+            System.Threading.Thread.Sleep(10); // the second status is stored at a later time
             UserManager.InsertStatus(user.ID, "second");
             Assert.Equal("second", UserManager.Get(user.ID).Status);
 
