@@ -1,3 +1,4 @@
+using System;
 using System.Configuration;
 using System.Web;
 namespace Sysazo.Incentive.Configuration
@@ -105,7 +106,7 @@ namespace Sysazo.Incentive.Configuration
 			{
 				if (HttpContext.Current != null && HttpContext.Current.Request != null)
 				{
-					return HttpContext.Current.Request.Url.AbsoluteUri.Remove(HttpContext.Current.Request.Url.AbsoluteUri.IndexOf(HttpContext.Current.Request.Url.AbsolutePath))
+					return HttpContext.Current.Request.Url.GetLeftPart(UriPartial.Authority)
 						+ ApplicationPath;
 				}
 				return ApplicationPath;
