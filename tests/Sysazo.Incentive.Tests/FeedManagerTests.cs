@@ -102,6 +102,15 @@ namespace Sysazo.Incentive.Tests
         }
 
         [Fact]
+        public void FetchFeeds_FindsTheFeedThatAPageAdvertisesUnderARelativeAddress()
+        {
+            using (JobTests.LocalServer server = new JobTests.LocalServer(path => path == "/news.xml"
+                ? "<?xml version=\"1.0\"?><rss version=\"2.0\"><channel><title>Advertised</title><link>http://127.0.0.1/</link><description>d</description></channel></rss>"
+                : "<html><head><link rel=\"alternate\" type=\"application/rss+xml\" href=\"/news.xml\" /></head><body></body></html>"))
+                Assert.Equal("Advertised", FeedManager.FetchFeeds(server.Url + "site")[server.Url + "news.xml"]);
+        }
+
+        [Fact]
         public void Feeds_OfAPackageBeingEdited_CanBeKeptInViewState()
         {
             var feeds = new System.Collections.Generic.List<Feed>() { FeedManager.Get(AddFeed("Kept").ID) };

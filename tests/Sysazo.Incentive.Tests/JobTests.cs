@@ -31,7 +31,7 @@ namespace Sysazo.Incentive.Tests
         /// Answers each request on 127.0.0.1 with what the handler returns for its path and body,
         /// and keeps the bodies of the POSTs by path.
         /// </summary>
-        sealed class LocalServer : IDisposable
+        internal sealed class LocalServer : IDisposable
         {
             readonly HttpListener listener = new HttpListener();
             public readonly string Url;

@@ -112,6 +112,7 @@ namespace Sysazo.Incentive.Logic
                                 // Try to load the feed
                                 try
                                 {
+                                    currUrl = new Uri(new Uri(url), currUrl).AbsoluteUri;
                                     RssDocument doc = RssDocument.Load(new Uri(currUrl));
                                     feeds.Add(currUrl, doc.Channel.Title);
                                 }
