@@ -41,6 +41,12 @@ namespace Sysazo.Incentive.Tests
             // By name: the most used tags, then in alphabetical order.
             Assert.Equal(new[] { t + "1" }, TagManager.GetTagCloud(root.ID, 1, TagSortOrder.Name).Select(x => x.Name));
             Assert.Equal(3, TagManager.GetTagCloud(null, 1000, TagSortOrder.Name).Single(x => x.Name == t + "1").Count);
+            // A spread of counts that is no multiple of five (4, 2, 1) still gives the middle weights.
+            Article spread = AddPage(null, new[] { t + "a", t + "b", t + "c" });
+            AddPage(spread.ID, new[] { t + "a", t + "b" });
+            AddPage(spread.ID, new[] { t + "a" });
+            AddPage(spread.ID, new[] { t + "a" });
+            Assert.Equal(new[] { 5, 3, 1 }, TagManager.GetTagCloud(spread.ID, 10, TagSortOrder.Popularity).Select(x => x.Weight));
 
             UserManager.CurrentUser = reader;
             Assert.Equal(new[] { 1, 1 }, TagManager.GetTagCloud(root.ID, 10, TagSortOrder.Name).Select(x => x.Count));

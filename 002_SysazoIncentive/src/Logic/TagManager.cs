@@ -169,7 +169,7 @@ namespace Sysazo.Incentive.Logic
             }
 
             // Set the weights
-            double distance = (max - min) / 5;
+            double distance = (max - min) / 5.0;
             foreach (Tag tag in tags)
             {
                 // The min check comes before the max check, so when every tag has the same count,
