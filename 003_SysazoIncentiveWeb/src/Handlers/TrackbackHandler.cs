@@ -88,9 +88,9 @@ namespace Sysazo.Incentive.Web.Handlers
                             return;
                         }
                     }
-                    catch (Exception ex)
+                    catch (Exception)
                     {
-                        SendResponse(context, ex.ToString());
+                        SendResponse(context, "Unable to process the trackback request.");
                     }
                 }
                 else
