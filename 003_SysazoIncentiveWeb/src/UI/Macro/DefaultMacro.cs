@@ -159,7 +159,7 @@ namespace Sysazo.Incentive.Web.UI.Macro
 
                     if (l.Attribute("onclick") != null)
                         l.Attribute("onclick").Remove();
-                    l.Add(new XAttribute("onclick", string.Format("return Global_OpenWidgetWindow('{0}', this, event, '{1}');", href[1], href[0])));
+                    l.Add(new XAttribute("onclick", string.Format("return Global_OpenWidgetWindow('{0}', this, event, '{1}');", HttpUtility.JavaScriptStringEncode(href[1]), HttpUtility.JavaScriptStringEncode(href[0]))));
                     addedWidgetTag = true;
                 }
             }
