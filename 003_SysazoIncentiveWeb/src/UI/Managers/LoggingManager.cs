@@ -8,6 +8,8 @@ namespace Sysazo.Incentive.Web.UI.Managers
 {
     public class LoggingManager
     {
+        private static readonly object LogFileLock = new object();
+
         /// <summary>
         /// Logs the specified message.
         /// </summary>
@@ -15,7 +17,7 @@ namespace Sysazo.Incentive.Web.UI.Managers
         /// <param name="e">The exception.</param>
         public static void Log(string message, Exception e)
         {            
-            string appDataPath = HttpContext.Current.Server.MapPath("~/");
+            string appDataPath = HttpRuntime.AppDomainAppPath;
             StringBuilder errorDetails = new StringBuilder();           
 
             appDataPath = appDataPath.EndsWith(@"\") ? appDataPath : appDataPath + @"\";
@@ -69,19 +71,22 @@ namespace Sysazo.Incentive.Web.UI.Managers
                 XmlDocument logFile = new XmlDocument();
                 string logFilePath = string.Format(@"{0}\{1}", appDataPath, fileName);
 
-                XmlElement logNode;
-                if (File.Exists(logFilePath))
+                lock (LogFileLock)
                 {
-                    logFile.Load(logFilePath);
-                    logNode=(XmlElement)logFile.DocumentElement.AppendChild(logFile.CreateElement("error"));
+                    XmlElement logNode;
+                    if (File.Exists(logFilePath))
+                    {
+                        logFile.Load(logFilePath);
+                        logNode=(XmlElement)logFile.DocumentElement.AppendChild(logFile.CreateElement("error"));
+                    }
+                    else
+                        logNode=(XmlElement)logFile.AppendChild(logFile.CreateElement("data")).AppendChild(logFile.CreateElement("error"));
+
+                    logNode.SetAttribute("time",DateTime.Now.ToString());
+                    logNode.AppendChild(logFile.CreateCDataSection(message + errorDetails.ToString()));                
+
+                    logFile.Save(logFilePath);
                 }
-                else
-                    logNode=(XmlElement)logFile.AppendChild(logFile.CreateElement("data")).AppendChild(logFile.CreateElement("error"));
-
-                logNode.SetAttribute("time",DateTime.Now.ToString());
-                logNode.AppendChild(logFile.CreateCDataSection(message + errorDetails.ToString()));                
-
-                logFile.Save(logFilePath);
             }
             catch (Exception ex)
             {
