@@ -184,6 +184,10 @@ namespace Sysazo.Incentive.Web.UI.Managers
                 widget.Configuration = attributes;
             }
             widget.State = string.Empty;
+            if (Get(widgetID) == null)
+            {
+                return null;
+            }
             // Insert runs before the dock is built, so the dock's ID and Tag are taken from the
             // widget as it is after insertion.
             WidgetManager.Insert(widget);
@@ -289,6 +293,10 @@ namespace Sysazo.Incentive.Web.UI.Managers
         {
             IncentiveRadDock dock = null;
             dock = CreateRadDock(widgetID, tabID, currentPage, "", attributes);
+            if (dock == null)
+            {
+                return null;
+            }
             try
             {
                 panel.ContentTemplateContainer.Controls.Add(dock);
@@ -330,6 +338,10 @@ namespace Sysazo.Incentive.Web.UI.Managers
             foreach (string id in widgetsID)
             {
                 dock = CreateRadDock(id, tabID, currentPage, "", null);
+                if (dock == null)
+                {
+                    continue;
+                }
                 panel.ContentTemplateContainer.Controls.Add(dock);
                 CreateSaveStateTrigger(dock, panel);
                 // AddDocks docks each widget on the server, so no client script is registered.
