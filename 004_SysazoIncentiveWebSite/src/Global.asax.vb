@@ -40,7 +40,7 @@ Public Class Global_asax
         {"^wiki/([^/?]+)/rss/?(\?|$)", "rss.ashx?action=wiki&id=$1"}, _
         {"^blog/([^/?]+)/rss/?(\?|$)", "rss.ashx?action=blog&target=blog&id=$1"}, _
         {"^feed/([^/?]+)/rss/?(\?|$)", "rss.ashx?action=feeds&id=$1"}, _
-        {"^wiki/([^/?]+)/?(\?|$)", "pages/default.2.aspx?id=$1"}, _
+        {"^wiki/([^/?]+)/?(\?|$)", "pages/wikipage.aspx?id=$1"}, _
         {"^blog/([^/?]+)/([0-9]{6})/([0-9]+)/?(\?|$)", "pages/blogpage.aspx?id=$1&month=$2&pageindex=$3"}, _
         {"^blog/([^/?]+)/([0-9]{4})/([0-9]+)/?(\?|$)", "pages/blogpage.aspx?id=$1&year=$2&pageindex=$3"}, _
         {"^blog/([^/?]+)/([0-9]+)/?(\?|$)", "pages/blogpage.aspx?id=$1&pageindex=$2"}, _
