@@ -129,7 +129,7 @@ Namespace UI.Controls
                     strWidget = arrEntry(3).Substring(3)
                     objAttributes("slug") = arrEntry(2)
                 End If
-                If m_objManager.Get(strWidget) IsNot Nothing Then m_objManager.AddDock(Panel, Zone, strWidget, Tab.ID, Page, objAttributes)
+                m_objManager.AddDock(Panel, Zone, strWidget, Tab.ID, Page, objAttributes)
             Next
             If strLeft = objProfile.Attributes("addfeed") Then Return
             objProfile.Attributes("addfeed") = strLeft
