@@ -3,6 +3,7 @@ using System.Xml;
 using System.IO;
 using System.Web;
 using System.Text;
+using Sysazo.Incentive.Web.Helper;
 
 namespace Sysazo.Incentive.Web.UI.Managers
 {
@@ -17,7 +18,7 @@ namespace Sysazo.Incentive.Web.UI.Managers
         /// <param name="e">The exception.</param>
         public static void Log(string message, Exception e)
         {            
-            string appDataPath = HttpRuntime.AppDomainAppPath;
+            string appDataPath = PathHelper.RootDir();
             StringBuilder errorDetails = new StringBuilder();           
 
             appDataPath = appDataPath.EndsWith(@"\") ? appDataPath : appDataPath + @"\";
