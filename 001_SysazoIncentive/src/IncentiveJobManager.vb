@@ -15,6 +15,7 @@ Public Class IncentiveJobManager
     Private m_objQueueMan As JobQueueManager
     Private m_objEvent As New EventLog
     Private WithEvents m_objTimer As New System.Timers.Timer
+    Private ReadOnly m_objLock As New Object
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
         Try
@@ -85,9 +86,12 @@ Public Class IncentiveJobManager
     End Sub
 
     Private Sub m_objTimer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles m_objTimer.Elapsed
-        m_objTimer.Stop()
-        m_objQueueMan.ProcessJob()
-        m_objTimer.Start()
+        SyncLock m_objLock
+            If m_objQueueMan Is Nothing Then Exit Sub
+            m_objTimer.Stop()
+            m_objQueueMan.ProcessJob()
+            m_objTimer.Start()
+        End SyncLock
     End Sub
 
     Protected Overrides Sub OnStart(ByVal args() As String)
@@ -99,9 +103,11 @@ Public Class IncentiveJobManager
 
     Protected Overrides Sub OnStop()
         ' CommandLine is False here, so StopJob returns without waiting for job threads.
-        m_objQueueMan.StopJob()
-        m_objQueueMan = Nothing
-        m_objTimer.Stop()
+        SyncLock m_objLock
+            m_objTimer.Stop()
+            m_objQueueMan.StopJob()
+            m_objQueueMan = Nothing
+        End SyncLock
         m_objEvent.WriteEntry("Incentive JobManager stopped", EventLogEntryType.Information)
     End Sub
 
