@@ -54,7 +54,7 @@ Public Class JobQueueManager
         Dim intRowPos As Integer
         Dim dictPosition As New Dictionary(Of Integer, String)
         Dim strPosition As String
-        If CommandLine Then
+        If CommandLine AndAlso m_objJobList IsNot Nothing Then
             WriteInfo("Waiting for jobs to finish...", False)
             WriteInfo("", False)
             Do
