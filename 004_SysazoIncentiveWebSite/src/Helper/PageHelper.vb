@@ -53,11 +53,12 @@ Namespace Helper
 
             ' Create the regular expression.
             Dim reg As Text.RegularExpressions.Regex
-            If HttpContext.Current.Cache("cleanhtmlregex") Is Nothing Then
+            Dim regexCacheKey As String = "cleanhtmlregex" & tagList
+            If HttpContext.Current.Cache(regexCacheKey) Is Nothing Then
                 reg = New Text.RegularExpressions.Regex("<(?!" & tagList & ">).+?>", Text.RegularExpressions.RegexOptions.IgnoreCase)
-                HttpContext.Current.Cache.Insert("cleanhtmlregex", reg, Nothing, Cache.NoAbsoluteExpiration, Cache.NoSlidingExpiration, CacheItemPriority.NotRemovable, Nothing)
+                HttpContext.Current.Cache.Insert(regexCacheKey, reg, Nothing, Cache.NoAbsoluteExpiration, Cache.NoSlidingExpiration, CacheItemPriority.NotRemovable, Nothing)
             Else
-                reg = CType(HttpContext.Current.Cache("cleanhtmlregex"), Text.RegularExpressions.Regex)
+                reg = CType(HttpContext.Current.Cache(regexCacheKey), Text.RegularExpressions.Regex)
             End If
             'Finally call replace and set return string to result
             Dim Result As String = reg.Replace(HTML, "")
@@ -226,7 +227,7 @@ Namespace Helper
             chrEndChars = EndChars.ToCharArray
             Dim Offset As Integer
             Dim Pos As Integer
-            Dim Start As Integer = Nothing
+            Dim Start As Integer = -1
             Dim Length As Integer
 
             If String.IsNullOrEmpty(Body) Then
@@ -252,7 +253,7 @@ Namespace Helper
                 'Get the offset from the last found location
                 Pos = TextToSearch.ToLower.IndexOf(strKeyword)
                 'If this one is found before the earliest occurence push pos (place)
-                If Pos < Start OrElse Start = Nothing Then
+                If Pos < Start OrElse Start = -1 Then
                     'We skip those not found
                     If Pos <> -1 Then Start = Pos
                 End If
@@ -307,15 +308,17 @@ Namespace Helper
                 HttpContext.Current.Cache.Insert("usercache", arrUsers, Nothing, Caching.Cache.NoAbsoluteExpiration, Caching.Cache.NoSlidingExpiration, CacheItemPriority.NotRemovable, Nothing)
             Else
                 arrUsers = CType(HttpContext.Current.Cache("usercache"), Generic.Dictionary(Of Integer, Model.User))
-                If arrUsers.ContainsKey(UserID) Then
-                    userCache = arrUsers(UserID)
-                Else
-                    userCache = UserManager.Get(UserID)
-                    If Not arrUsers.ContainsKey(UserID) Then
-                        arrUsers.Add(UserID, userCache)
+                SyncLock arrUsers
+                    If arrUsers.ContainsKey(UserID) Then
+                        userCache = arrUsers(UserID)
+                    Else
+                        userCache = UserManager.Get(UserID)
+                        If Not arrUsers.ContainsKey(UserID) Then
+                            arrUsers.Add(UserID, userCache)
+                        End If
+                        HttpContext.Current.Cache.Insert("usercache", arrUsers, Nothing, Caching.Cache.NoAbsoluteExpiration, Caching.Cache.NoSlidingExpiration, CacheItemPriority.NotRemovable, Nothing)
                     End If
-                    HttpContext.Current.Cache.Insert("usercache", arrUsers, Nothing, Caching.Cache.NoAbsoluteExpiration, Caching.Cache.NoSlidingExpiration, CacheItemPriority.NotRemovable, Nothing)
-                End If
+                End SyncLock
             End If
 
             If userCache IsNot Nothing AndAlso userCache.ID <> -1 Then
@@ -338,9 +341,11 @@ Namespace Helper
             If HttpContext.Current.Cache("usercache") IsNot Nothing Then
                 Dim arrUsers As Generic.Dictionary(Of Integer, Model.User)
                 arrUsers = CType(HttpContext.Current.Cache("usercache"), Generic.Dictionary(Of Integer, Model.User))
-                If arrUsers.ContainsKey(UserID) Then
-                    arrUsers.Remove(UserID)
-                End If
+                SyncLock arrUsers
+                    If arrUsers.ContainsKey(UserID) Then
+                        arrUsers.Remove(UserID)
+                    End If
+                End SyncLock
             End If
         End Sub
 
