@@ -99,16 +99,31 @@ Namespace Helper
 			objElement = objXmlDocument.DocumentElement.AppendChild(objXmlDocument.CreateElement("version"))
 			objElement.AppendChild(objXmlDocument.CreateCDataSection(objItem.Version))
 			objElement = objXmlDocument.DocumentElement.AppendChild(objXmlDocument.CreateElement("name"))
-			objElement.AppendChild(objXmlDocument.CreateCDataSection(objItem.Name))
+			AppendCData(objXmlDocument, objElement, objItem.Name)
 			objElement = objXmlDocument.DocumentElement.AppendChild(objXmlDocument.CreateElement("description"))
-			objElement.AppendChild(objXmlDocument.CreateCDataSection(objItem.Description))
+			AppendCData(objXmlDocument, objElement, objItem.Description)
 			objElement = objXmlDocument.DocumentElement.AppendChild(objXmlDocument.CreateElement("body"))
-			objElement.AppendChild(objXmlDocument.CreateCDataSection(objItem.Body))
+			AppendCData(objXmlDocument, objElement, objItem.Body)
 			objElement = objXmlDocument.DocumentElement.AppendChild(objXmlDocument.CreateElement("createddate"))
 			objElement.AppendChild(objXmlDocument.CreateCDataSection(PageHelper.ConvertToXmlDate(objItem.CreatedDate)))
 
 			Return objXmlDocument
 		End Function
+
+		Private Shared Sub AppendCData(ByVal objXmlDocument As XmlDocument, ByVal objElement As XmlNode, ByVal strText As String)
+			' "]]>" cannot appear inside one CDATA section, so the text is split across sections there.
+			Dim intStart As Integer = 0
+			If strText IsNot Nothing Then
+				Dim intPos As Integer = strText.IndexOf("]]>", StringComparison.Ordinal)
+				While intPos >= 0
+					objElement.AppendChild(objXmlDocument.CreateCDataSection(strText.Substring(intStart, intPos + 2 - intStart)))
+					intStart = intPos + 2
+					intPos = strText.IndexOf("]]>", intStart, StringComparison.Ordinal)
+				End While
+				strText = strText.Substring(intStart)
+			End If
+			objElement.AppendChild(objXmlDocument.CreateCDataSection(strText))
+		End Sub
 
 		Private Function LoadXmlDocument(ByVal strXml As String) As WorkingCopyItem
 			Dim objXmlDocument As New XmlDocument
