@@ -35,7 +35,7 @@ Public Class ServiceHelper
                 .Expires = DateAdd("yyyy", 1, Now)
             End With
 
-            If Context.Response.Cookies("timezone") Is Nothing Then
+            If Array.IndexOf(Context.Response.Cookies.AllKeys, "timezone") >= 0 Then
                 Context.Response.SetCookie(objCookie)
             Else
                 Context.Response.Cookies.Add(objCookie)
