@@ -173,7 +173,7 @@ Namespace UI.Controls
             Else
                 ' The frame starts on loading.htm. The real address is kept in framesource on the
                 ' enclosing div.
-                writer.Write("<iframe name=""contextmenu_{0}"" width=""100%"" height=""100%"" border=""0"" frameborder=""0"" scrolling=""no"" src=""{0}controls/contextmenu/loading.htm""></iframe>", PathHelper.RootUrl)
+                writer.Write("<iframe name=""contextmenu_{1}"" width=""100%"" height=""100%"" border=""0"" frameborder=""0"" scrolling=""no"" src=""{0}controls/contextmenu/loading.htm""></iframe>", PathHelper.RootUrl, objXmlParent.GetAttribute("id"))
             End If
 
             writer.Write("</div>")
