@@ -128,6 +128,7 @@ Namespace UI.Controls
         Private Sub SetDate()
             ' Both the calendar and the time box route through here, so editing one keeps the
             ' other part. Seconds are dropped.
+            If GetHour() > 23 OrElse GetMinute() > 59 Then Exit Sub
             SelectedDate = New DateTime(ctlCalendar.SelectedDate.Year, ctlCalendar.SelectedDate.Month, ctlCalendar.SelectedDate.Day, GetHour, GetMinute, 0)
         End Sub
 
@@ -136,11 +137,13 @@ Namespace UI.Controls
         End Sub
 
         Private Sub txtTime_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtTime.TextChanged
+            If ctlCalendar.SelectedDate = DateTime.MinValue Then Exit Sub
             SetDate()
         End Sub
 
         Private Sub btnReset_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnReset.Click
             SelectedDate = Nothing
+            ctlCalendar.SelectedDates.Clear()
 
             txtTime.Text = "00:00"
             ' Re-runs the mask validator against the reset text so a stale validation message
