@@ -215,7 +215,7 @@ Namespace UI.Controls
               writer.Write(objItem.Text)
             End If
             writer.Write("</a>")
-            If Not objItem.Items Is Nothing Then
+            If Not objItem.Items Is Nothing AndAlso objItem.Items.Count > 0 Then
               intChildCount = objItem.Items.Count
               intChildsSeen = 0
               Dim blnFirstChild As Boolean = True
@@ -264,11 +264,14 @@ Namespace UI.Controls
               Next
 
               writer.WriteLine("</ul>")
+              writer.WriteLine("</li>")
             Else
               writer.WriteLine("</li>")
             End If
           Next
-          writer.WriteLine("</ul>")
+          If Not blnFirst Then
+            writer.WriteLine("</ul>")
+          End If
         End If
 
       End If
