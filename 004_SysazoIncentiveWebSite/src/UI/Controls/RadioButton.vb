@@ -8,7 +8,7 @@ Namespace UI.Controls
         ' Marks the page as changed on click. It is prepended so it runs before any existing
         ' onclick.
         Attributes.Add("onclick", "Global_IsDirty = true;")
-      Else
+      ElseIf Not Attributes("onclick").StartsWith("Global_IsDirty = true;", System.StringComparison.Ordinal) Then
         Attributes.Add("onclick", "Global_IsDirty = true;" & Attributes("onclick"))
       End If
       ' Overwrites any CssClass set in markup.
