@@ -102,8 +102,9 @@ Public Class Slider
     End Sub
 
     Protected Sub txtBound_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
-        If Page.IsPostBack Then
-            SetValue(Integer.Parse(txtBound.Text))
+        Dim intValue As Integer
+        If Page.IsPostBack AndAlso Integer.TryParse(txtBound.Text, intValue) Then
+            SetValue(intValue)
         End If
     End Sub
 
