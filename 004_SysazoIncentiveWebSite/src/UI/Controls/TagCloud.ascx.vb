@@ -106,7 +106,7 @@ Public Class TagCloud
                     If Me.OnClientClick.IndexOf("{0}") = -1 Then
                         .OnClientClick = Me.OnClientClick & ";return false;"
                     Else
-                        .OnClientClick = String.Format(Me.OnClientClick, Tag.Name) & ";return false;"
+                        .OnClientClick = String.Format(Me.OnClientClick, System.Web.HttpUtility.JavaScriptStringEncode(Tag.Name)) & ";return false;"
                     End If
 
                 End If
