@@ -27,9 +27,8 @@ Partial Class TagView
             Dim listTags As List(Of String) = DirectCast(ViewState(ClientID & "_Tags"), List(Of String))
 
             If (listTags Is Nothing) Then
-                Me.ViewState(ClientID & "_Tags") = New List(Of String)
-
-                Return New List(Of String)
+                listTags = New List(Of String)
+                Me.ViewState(ClientID & "_Tags") = listTags
             End If
 
             Return listTags
