@@ -49,8 +49,8 @@ Namespace UI.Controls
         ' Uses plus signs, unlike ToolbarLink, which uses hyphens.
         ToolTip = "Ctrl+Shift+" & Shortcut.ToUpper
         ' Applied only when a Shortcut is set. The comparison prevents appending the disable
-        ' script to itself.
-        If DisableMultipleClicks AndAlso OnClientClick <> m_strDisableClickScript Then OnClientClick &= m_strDisableClickScript
+        ' script more than once.
+        If DisableMultipleClicks AndAlso Not OnClientClick.EndsWith(m_strDisableClickScript, StringComparison.Ordinal) Then OnClientClick &= m_strDisableClickScript
       End If
     End Sub
 
