@@ -30,6 +30,7 @@ Namespace UI.Managers
             End If
 
             Me.m_colBlogTemplateItems = HttpContext.Current.Cache.Item("incentivetemplates")
+            If Me.m_colBlogTemplateItems Is Nothing Then Me.m_colBlogTemplateItems = New Dictionary(Of String, BlogTemplateItem)
         End Sub
 
         ''' <summary>
