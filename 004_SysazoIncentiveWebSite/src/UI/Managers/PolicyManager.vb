@@ -75,7 +75,7 @@ Namespace UI.Managers
             ' Check default settings
             If String.IsNullOrEmpty(SettingsManager.Get("policy.usergroup.default")) Then
                 ' Default to old functionality if policy.usergroup.default setting doesn't exist
-                If Not Policies.ContainsKey(PolicyID) OrElse Not Policies(PolicyID).IsDefault Then
+                If Policies Is Nothing OrElse Not Policies.ContainsKey(PolicyID) OrElse Not Policies(PolicyID).IsDefault Then
                     ' Without a "policy.usergroup.default" setting, the XML "default" flag
                     ' decides, and unknown IDs are denied.
                     Return False
