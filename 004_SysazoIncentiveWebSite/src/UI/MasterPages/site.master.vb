@@ -92,6 +92,13 @@ Public Class site
 
         Page.Header.DataBind()
 
+        ' Set statistic tracking script
+        If Not String.IsNullOrEmpty(BodyCssClass) AndAlso _
+           BodyCssClass.ToLower.IndexOf("settings") = -1 AndAlso _
+           Not String.IsNullOrEmpty(SettingsManager.Get("statistic.script", "")) Then
+            stat.Text = SettingsManager.Get("statistic.script", "")
+        End If
+
         ' Check if nav should be hidden
         If SettingsManager.Get("showtopmenu", "1") = "0" OrElse SelectedMenu = "login" Then
             divNav.Visible = False
@@ -203,13 +210,6 @@ Public Class site
                     topnav.Items.Add(New MenuItem("", Resources.incentive.SignUpNewAccount, Nothing, Nothing, String.Format("{0}pages/signup.aspx", PathHelper.RootUrl), Nothing))
                 End If
             End If
-        End If
-
-        ' Set statistic tracking script
-        If Not String.IsNullOrEmpty(BodyCssClass) AndAlso _
-           BodyCssClass.ToLower.IndexOf("settings") = -1 AndAlso _
-           Not String.IsNullOrEmpty(SettingsManager.Get("statistic.script", "")) Then
-            stat.Text = SettingsManager.Get("statistic.script", "")
         End If
 
     End Sub
