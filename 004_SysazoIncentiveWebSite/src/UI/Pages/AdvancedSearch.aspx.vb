@@ -65,11 +65,15 @@ Namespace UI.Pages
             End If
 
             If SettingsManager.Get("showblog", "1") <> "1" Then
-                radType.Items.RemoveAt(radType.Items.Count - 1)
+                Dim blogItem As ListItem = radType.Items.FindByValue("/blog")
+                If blogItem IsNot Nothing Then
+                    radType.Items.Remove(blogItem)
+                End If
             End If
         End Sub
 
         Private Sub SetVisibleFilter()
+            chkFilter.Enabled = True
             For Each li As ListItem In chkFilter.Items
                 li.Enabled = True
             Next
@@ -119,7 +123,12 @@ Namespace UI.Pages
             End If
             If txtOr.Text.Length > 0 Then
                 objQuery.Append(" (")
-                GetSearchPart(txtOr.Text, objQuery, " OR ")
+                Dim objOr As New StringBuilder
+                GetSearchPart(txtOr.Text, objOr, " OR ")
+                If objOr.Length > 0 Then
+                    objOr.Remove(0, 4)
+                End If
+                objQuery.Append(objOr.ToString())
                 objQuery.Append(")")
             End If
             If txtExclude.Text.Length > 0 Then
