@@ -49,9 +49,9 @@ Partial Class AttachFile
                           PathHelper.ToUrl(outFilePath),
                           randomName,
                           file.PostedFile.ContentType,
-                          newDescription.Replace("""", "").Replace("'", ""),
+                          System.Web.HttpUtility.JavaScriptStringEncode(newDescription.Replace("""", "").Replace("'", "")),
                           file.PostedFile.ContentLength,
-                          newAltTitle.Replace("""", "").Replace("'", ""),
+                          System.Web.HttpUtility.JavaScriptStringEncode(newAltTitle.Replace("""", "").Replace("'", "")),
                           shortFilePathEncoded.Replace("""", "").Replace("'", "")), True)
 
     End Sub
