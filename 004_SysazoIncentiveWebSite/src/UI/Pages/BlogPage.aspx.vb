@@ -175,7 +175,7 @@ Namespace UI.Pages
             End If
 
             If blnDateFilter Then
-                If Not Request.QueryString("month") Is Nothing Then
+                If dtmFrom.Month = dtmTo.Month Then
                     strPath = Request.QueryString("month")
                 Else
                     strPath = Request.QueryString("year")
