@@ -30,7 +30,7 @@ Namespace UI.Pages
 
             If Not String.IsNullOrEmpty(Request.QueryString("profileslug")) Then
 
-                Dim objProfile As Profile = CType(ContentManager.Get(Request.QueryString("profileslug")), Profile)
+                Dim objProfile As Profile = TryCast(ContentManager.Get(Request.QueryString("profileslug")), Profile)
 
                 If objProfile IsNot Nothing Then
 
@@ -152,19 +152,21 @@ Namespace UI.Pages
 
                 Dim objUserList As Dictionary(Of Integer, User) = CType(Cache("usercache"), Dictionary(Of Integer, User))
 
-                If objUserList.ContainsKey(m_objUser.ID) Then
+                SyncLock objUserList
+                    If objUserList.ContainsKey(m_objUser.ID) Then
 
-                    objUserList.Remove(m_objUser.ID)
+                        objUserList.Remove(m_objUser.ID)
 
-                    System.Web.HttpContext.Current.Cache.Insert("usercache", _
-                                                                objUserList, _
-                                                                Nothing, _
-                                                                Cache.NoAbsoluteExpiration, _
-                                                                Cache.NoSlidingExpiration, _
-                                                                CacheItemPriority.NotRemovable, _
-                                                                Nothing)
+                        System.Web.HttpContext.Current.Cache.Insert("usercache", _
+                                                                    objUserList, _
+                                                                    Nothing, _
+                                                                    Cache.NoAbsoluteExpiration, _
+                                                                    Cache.NoSlidingExpiration, _
+                                                                    CacheItemPriority.NotRemovable, _
+                                                                    Nothing)
 
-                End If
+                    End If
+                End SyncLock
 
             End If
 
