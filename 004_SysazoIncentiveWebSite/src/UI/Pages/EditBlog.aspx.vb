@@ -463,7 +463,6 @@ Namespace UI.Pages
             SaveConfig(CurrentContent)
             ' A checked minor-change box passes False as the second argument.
             ContentManager.Update(CurrentContent, Not blnMinor.Checked)
-            SaveAvatar(CurrentContent)
 
             ' Only a top-level blog gets its access rebuilt. For a blog below another, the writer
             ' and reader sections are hidden and its access is left as it was.
@@ -477,7 +476,10 @@ Namespace UI.Pages
                 ContentHelper.SetChildAcl(CurrentContent.ID, Model.ContentType.Blog Or Model.ContentType.Post, colAccess, AccessMask.Administer)
 
                 SetAclForPosts(colAccess)
+                CurrentContent.AccessControlList = colAccess
             End If
+
+            SaveAvatar(CurrentContent)
 
             Response.Redirect(CurrentContent.Url)
         End Sub
