@@ -143,9 +143,9 @@ Partial Public Class EditFeed
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
         MyBase.OnLoad(e)
 
-        ' Rebinding on every load keeps the repeater in step with Feeds. Handlers that change
-        ' Feeds bind again afterwards.
-        PopulateFeeds()
+        ' Binding on the first request fills the repeater from Feeds. On postback it rebuilds from
+        ' view state, and handlers that change Feeds bind again afterwards.
+        If Not Page.IsPostBack Then PopulateFeeds()
 
         ' Fields are filled only on the first request, so values posted back by the user are not
         ' overwritten.
@@ -215,7 +215,7 @@ Partial Public Class EditFeed
             If m_blnInternalSearch Then
                 DirectCast(e.Item.FindControl("litHeadline"), HtmlGenericControl).InnerHtml = String.Format(Resources.incentive.FeedsFoundWhenSearchingFor, HttpUtility.HtmlEncode(txtSearch.Text))
             Else
-                DirectCast(e.Item.FindControl("litHeadline"), HtmlGenericControl).InnerHtml = String.Format(Resources.incentive.FoundAndValidatedRSS, HttpUtility.HtmlEncode(IIf(txtSearch.Text.StartsWith("http://"), txtSearch.Text, String.Format("http://{0}", txtSearch.Text)).ToString()))
+                DirectCast(e.Item.FindControl("litHeadline"), HtmlGenericControl).InnerHtml = String.Format(Resources.incentive.FoundAndValidatedRSS, HttpUtility.HtmlEncode(IIf(txtSearch.Text.StartsWith("http://") OrElse txtSearch.Text.StartsWith("https://"), txtSearch.Text, String.Format("http://{0}", txtSearch.Text)).ToString()))
             End If
         ElseIf e.Item.ItemType = ListItemType.AlternatingItem OrElse e.Item.ItemType = ListItemType.Item Then
             Dim kvpFeed As KeyValuePair(Of String, String) = DirectCast(e.Item.DataItem, KeyValuePair(Of String, String))
