@@ -497,9 +497,6 @@ Public Class EditPage
                     End If
                 End If
 
-                objWorkingCopyHelper.Remove()
-                CurrentVersion = 0
-
                 With CurrentContent
                     .Title = txtName.Text
                     .Summary = txtSummary.Text
@@ -521,6 +518,9 @@ Public Class EditPage
                     DisplayMessage(Resources.incentive.CouldNotAttachFile)
                     Exit Sub
                 End Try
+
+                objWorkingCopyHelper.Remove()
+                CurrentVersion = 0
 
                 If CurrentContent.Attributes.ContainsKey("ishiddendraft") Then
                     If CurrentContent.Type = Model.ContentType.Article Then
