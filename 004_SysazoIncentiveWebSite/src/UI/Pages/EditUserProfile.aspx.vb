@@ -52,7 +52,7 @@ Partial Public Class EditUserProfile
 
         ' Access is allowed to the signed-in, non-anonymous owner of the profile or to any admin;
         ' everyone else gets an exception.
-        If (Not m_objUser Is Nothing AndAlso Not UserManager.CurrentUser Is UserManager.AnonymousUser AndAlso m_objUser.ID = UserManager.CurrentUser.ID) OrElse UserManager.CurrentUser.IsAdmin Then
+        If Not m_objUser Is Nothing AndAlso ((Not UserManager.CurrentUser Is UserManager.AnonymousUser AndAlso m_objUser.ID = UserManager.CurrentUser.ID) OrElse UserManager.CurrentUser.IsAdmin) Then
             ContentHelper.SetMetaInformation(Me, Nothing, Resources.incentive.Edit, m_objUser.Profile.Title)
 
             lnkBack.HRef = m_objUser.Profile.Url
