@@ -183,7 +183,7 @@ Public Class FeedPage
 
             'Content
             Dim divSummary As HtmlGenericControl = e.Item.FindControl("divSummary")
-            divSummary.InnerHtml = String.Format("{0}<p>{1}</p>", loFeedItem.Summary, loFeedItem.Body)
+            divSummary.InnerHtml = String.Format("{0}<p>{1}</p>", Server.HtmlEncode(Server.HtmlDecode(StringExtensions.StripTags(loFeedItem.Summary))), Server.HtmlEncode(Server.HtmlDecode(StringExtensions.StripTags(loFeedItem.Body))))
 
             'Like
             Dim btnLike As Likes = e.Item.FindControl("btnLikeFeedItem")
