@@ -282,7 +282,8 @@ Namespace UI.Pages
         End Sub
 
         Private Sub btnSearch_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnSearch.Click
-            ' A new search always starts at page index 0.
+            ' A new search always starts at page index 0, with no total carried over.
+            hdnHitCount.Value = String.Empty
             Search(0, txtQuery.Text)
         End Sub
 
