@@ -63,27 +63,28 @@ Partial Public Class PageException
     End Function
 
     Private Sub btnSendReport_Click(sender As Object, e As EventArgs) Handles btnSendReport.Click
-        Dim objWebClient As New WebClient
+        Using objWebClient As New WebClient
 
-        If Session("incentivelasterror") IsNot Nothing Then
-            Dim strParameters As String
-            ' Each field is URL-encoded so "&" or "=" in the user's text cannot split the form
-            ' body.
-            strParameters = String.Format("feedbackurl={0}&feedbackkey=error&feedback={1}&errormessage={2}", System.Web.HttpUtility.UrlEncode(Request.UrlReferrer.ToString), System.Web.HttpUtility.UrlEncode(txtFeedback.Text), System.Web.HttpUtility.UrlEncode(FormatErrorMessage(Session("incentivelasterror"))))
+            If Session("incentivelasterror") IsNot Nothing Then
+                Dim strParameters As String
+                ' Each field is URL-encoded so "&" or "=" in the user's text cannot split the form
+                ' body.
+                strParameters = String.Format("feedbackurl={0}&feedbackkey=error&feedback={1}&errormessage={2}", System.Web.HttpUtility.UrlEncode(Convert.ToString(Request.UrlReferrer)), System.Web.HttpUtility.UrlEncode(txtFeedback.Text), System.Web.HttpUtility.UrlEncode(FormatErrorMessage(Session("incentivelasterror"))))
 
-            objWebClient.Headers.Add("Content-Type", "application/x-www-form-urlencoded")
+                objWebClient.Headers.Add("Content-Type", "application/x-www-form-urlencoded")
 
-            Try
-                objWebClient.UploadString("http://license.example/IncentiveFeedback.aspx", strParameters)
-            Catch ex As Exception
-                ' Single quotes are escaped so the message cannot end the JavaScript string early.
-                Page.ClientScript.RegisterClientScriptBlock(Me.GetType(), "incentive_displaymessage", String.Format("alert('{0}');", CStr(String.Format(Resources.incentive.ProvideFeedbackError, ex.Message)).Replace("'", "\'")), True)
-                Exit Sub
-            End Try
+                Try
+                    objWebClient.UploadString("http://license.example/IncentiveFeedback.aspx", strParameters)
+                Catch ex As Exception
+                    ' Single quotes are escaped so the message cannot end the JavaScript string early.
+                    Page.ClientScript.RegisterClientScriptBlock(Me.GetType(), "incentive_displaymessage", String.Format("alert('{0}');", CStr(String.Format(Resources.incentive.ProvideFeedbackError, ex.Message)).Replace("'", "\'")), True)
+                    Exit Sub
+                End Try
 
-            Page.ClientScript.RegisterClientScriptBlock(Me.GetType(), "incentive_displaymessage", String.Format("alert('{0}');", Resources.incentive.ErrorReportSent), True)
+                Page.ClientScript.RegisterClientScriptBlock(Me.GetType(), "incentive_displaymessage", String.Format("alert('{0}');", Resources.incentive.ErrorReportSent), True)
 
-        End If
+            End If
+        End Using
     End Sub
 
 
