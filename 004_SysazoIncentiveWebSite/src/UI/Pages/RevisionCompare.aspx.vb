@@ -41,7 +41,8 @@ Public Class RevisionCompare
 
         Dim intLeft, intRight As Integer
 
-        If Int32.TryParse(Request.QueryString("revisionleft"), intLeft) AndAlso Int32.TryParse(Request.QueryString("revisionright"), intRight) Then
+        If Int32.TryParse(Request.QueryString("revisionleft"), intLeft) AndAlso Int32.TryParse(Request.QueryString("revisionright"), intRight) _
+            AndAlso intLeft >= 0 AndAlso intLeft < GetRevisions().Count AndAlso intRight >= 0 AndAlso intRight < GetRevisions().Count Then
             Dim objLeft As Model.Revision = GetRevisions()(intLeft)
             Dim objRight As Model.Revision = GetRevisions()(intRight)
 
