@@ -85,7 +85,7 @@ Namespace UI.Pages
             'get from the query string or the cookies the requested page size (number of results per page)
             Dim intPageSize As Integer
             If Not String.IsNullOrEmpty(Request.QueryString("s")) AndAlso Integer.TryParse(Request.QueryString("s"), intPageSize) Then
-                If (intPageSize < 0) Then
+                If (intPageSize < 1) Then
                     intPageSize = 1
                 ElseIf (intPageSize > 200) Then
                     intPageSize = 200
@@ -96,7 +96,7 @@ Namespace UI.Pages
                 Response.Cookies("pagesize").Path = "/"
 
                 m_intPageSize = intPageSize
-            ElseIf (Not Request.Cookies("pagesize") Is Nothing AndAlso Integer.TryParse(Request.Cookies("pagesize").Value, intPageSize)) Then
+            ElseIf (Not Request.Cookies("pagesize") Is Nothing AndAlso Integer.TryParse(Request.Cookies("pagesize").Value, intPageSize) AndAlso intPageSize >= 1 AndAlso intPageSize <= 200) Then
                 m_intPageSize = intPageSize
             End If
 
