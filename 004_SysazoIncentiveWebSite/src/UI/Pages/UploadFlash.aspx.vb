@@ -48,7 +48,7 @@ Namespace UI.Pages
 
     Private Sub lnkUpload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lnkUpload.Click
 
-        If Request.Files.Count = 0 Then
+        If Request.Files.Count = 0 OrElse String.IsNullOrEmpty(Request.Files(0).FileName) Then
             DisplayMessage(Sysazo.Incentive.Web.Site.Resources.incentive.SelectFileBeforeUploading)
             Exit Sub
         End If
