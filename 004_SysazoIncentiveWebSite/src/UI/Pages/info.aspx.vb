@@ -302,7 +302,7 @@ Partial Public Class InfoPage
             Dim strUserLink As String = String.Format("{0}user/{1}", PathHelper.RootUrl(), objRevision.CreatedBy)
 
             If Not String.IsNullOrEmpty(objRevision.ChangeDescription) Then
-                strComment = String.Format("({0})", objRevision.ChangeDescription)
+                strComment = String.Format("({0})", Server.HtmlEncode(objRevision.ChangeDescription))
             End If
 
             ' Versions 0 and -1 are not stored revisions, so they are shown without a revision
