@@ -22,7 +22,7 @@ Namespace UI.Pages
                 End If
 
                 ' Keeps RootUrl & redirect from doubling the slash when the root is "/".
-                If redirect.StartsWith("/") Then redirect = redirect.Remove(0, 1)
+                redirect = redirect.TrimStart("/"c, "\"c)
 
                 UserManager.CurrentUser.Profile.Attributes("startpage") = redirect
                 Logic.UserManager.Update(UserManager.CurrentUser, False)
