@@ -64,6 +64,7 @@ Namespace UI.Pages
 			' hdnSort holds content IDs in the new order, comma-separated. A non-numeric entry
 			' makes Integer.Parse throw, and unknown IDs are skipped.
 			For Each strID In Split(Request.Form("hdnSort"), ",")
+				If String.IsNullOrEmpty(strID) Then Continue For
 				c = ContentManager.Get(Integer.Parse(strID))
 
 				If c IsNot Nothing Then
