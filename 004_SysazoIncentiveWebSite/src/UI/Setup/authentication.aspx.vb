@@ -10,6 +10,7 @@ Public Partial Class _authentication
     Protected Overrides Sub OnInit(ByVal e As EventArgs)
         Dim objMaster As setup = DirectCast(Me.Master, setup)
         objMaster.StepName() = "authentication"
+        MyBase.OnInit(e)
     End Sub
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
