@@ -212,6 +212,7 @@ Namespace UI
                     ' When nothing matches, a new element named NodeName is appended directly to
                     ' the root.
                     objNode = m_objDocument.DocumentElement.AppendChild(m_objDocument.CreateElement(NodeName)) 
+                    If Not String.IsNullOrEmpty(AttributeName) Then CType(objNode, XmlElement).SetAttribute(AttributeName, AttributeValue)
                 objNode.InnerText = Value
                 End If
 		End Set
@@ -255,9 +256,10 @@ Namespace UI
 
                 Dim objNode As XmlNode
 
-                objNode = GetNode(NodeName, "", "")
+                objNode = GetNode(NodeName, AttributeName, AttributeValue)
                 If objNode Is Nothing Then
                     objNode = m_objDocument.DocumentElement.AppendChild(m_objDocument.CreateElement(NodeName))
+                    If Not String.IsNullOrEmpty(AttributeName) Then CType(objNode, XmlElement).SetAttribute(AttributeName, AttributeValue)
                 End If
                 ' Existing children of the node are replaced, not merged.
                 objNode.InnerXml = objNewDoc.DocumentElement.InnerXml
@@ -282,7 +284,7 @@ Namespace UI
                 End If
                 For Each elNode As XmlElement In m_objDocument.SelectNodes(String.Format("//*[@{0}]", strAttributeName))
                     If Not String.IsNullOrEmpty(elNode.GetAttribute(strAttributeName)) AndAlso elNode.GetAttribute(strAttributeName).ToLower.StartsWith(IncentiveConfiguration.Current.RootUrl) Then
-                        elNode.SetAttribute(strAttributeName, elNode.GetAttribute(strAttributeName).ToLower.Replace(IncentiveConfiguration.Current.RootUrl, PathHelper.RootUrl))
+                        elNode.SetAttribute(strAttributeName, PathHelper.RootUrl & elNode.GetAttribute(strAttributeName).Substring(IncentiveConfiguration.Current.RootUrl.Length))
                     End If
                 Next
             End If
