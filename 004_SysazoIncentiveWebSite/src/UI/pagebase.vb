@@ -366,7 +366,7 @@ Namespace UI
 #Region " Navigation "
 
         Public Function GetTopArticle() As Content
-            If String.IsNullOrEmpty(CurrentContentName) Then Return Nothing
+            If String.IsNullOrEmpty(CurrentContentName) OrElse CurrentContent Is Nothing Then Return Nothing
 
             ' Results are cached per request in Context.Items by content ID. The first entry of
             ' Parents is returned; content without parents returns itself and is not cached.
