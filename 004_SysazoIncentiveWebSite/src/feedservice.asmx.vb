@@ -28,9 +28,9 @@ Public Class feedservice
         Dim arrOutput(3) As String
 
         If objItem IsNot Nothing Then
-            arrOutput(0) = String.Format("<h2 title=""{0}"">{1}</h2>", objItem.Title.StripTags(), objItem.Title.StripTags().Ellipsis(22))
+            arrOutput(0) = String.Format("<h2 title=""{0}"">{1}</h2>", Server.HtmlEncode(Server.HtmlDecode(objItem.Title.StripTags())), Server.HtmlEncode(Server.HtmlDecode(objItem.Title.StripTags()).Ellipsis(22)))
 
-            arrOutput(1) = String.Format("<span class=""byline"">{0} <a href=""{1}"" alt="""" target=""_blank"">{1}</a>, {2} - <a href=""{3}"" alt=""{3}"" target=""_blank"">{4}</a></span>", Resources.incentive.From, objItem.Feed.SiteUrl, objHelper.GetDateLine(objItem.Published), objItem.ItemUrl, Resources.incentive.ReadOriginalPost)
+            arrOutput(1) = String.Format("<span class=""byline"">{0} <a href=""{1}"" alt="""" target=""_blank"">{1}</a>, {2} - <a href=""{3}"" alt=""{3}"" target=""_blank"">{4}</a></span>", Resources.incentive.From, SafeUrl(objItem.Feed.SiteUrl), objHelper.GetDateLine(objItem.Published), SafeUrl(objItem.ItemUrl), Resources.incentive.ReadOriginalPost)
             arrOutput(2) = Server.HtmlDecode(objItem.Body).StripTags().Ellipsis(200)
         End If
 
@@ -53,7 +53,7 @@ Public Class feedservice
             Dim objItems As Incentive.Collections.PagedList(Of FeedItem) = FeedManager.GetFeedItemsByPackage(objPackage.ID, intPageIndex, intPageSize, intItemCount)
 
             For Each objItem As FeedItem In objItems
-                objBuilder.AppendFormat("<li><a href=""{5}"" class=""feeditem"" onclick=""loadFeed('{0}', this);return false;"" alt="""" title=""{6}"">{1}</a><span class=""byline"">{2} {3}, {4}</span></li>", objItem.ID, Server.HtmlEncode(objItem.Title.Ellipsis(30)), Resources.incentive.From, FeedManager.Get(objItem.FeedID).Title, objHelper.GetDateLine(objItem.Published), objItem.ItemUrl, Server.HtmlEncode(objItem.Title))
+                objBuilder.AppendFormat("<li><a href=""{5}"" class=""feeditem"" onclick=""loadFeed('{0}', this);return false;"" alt="""" title=""{6}"">{1}</a><span class=""byline"">{2} {3}, {4}</span></li>", objItem.ID, Server.HtmlEncode(objItem.Title.Ellipsis(30)), Resources.incentive.From, Server.HtmlEncode(FeedManager.Get(objItem.FeedID).Title), objHelper.GetDateLine(objItem.Published), SafeUrl(objItem.ItemUrl), Server.HtmlEncode(objItem.Title))
             Next
 
             If objBuilder.Length = 0 AndAlso intPageIndex = 0 Then
@@ -65,6 +65,15 @@ Public Class feedservice
         End If
 
         Return arrOutput
+    End Function
+
+    Private Function SafeUrl(ByVal strUrl As String) As String
+        Dim objUri As System.Uri = Nothing
+        If System.Uri.TryCreate(strUrl, System.UriKind.Absolute, objUri) AndAlso _
+            (objUri.Scheme = System.Uri.UriSchemeHttp OrElse objUri.Scheme = System.Uri.UriSchemeHttps) Then
+            Return Server.HtmlEncode(strUrl)
+        End If
+        Return "#"
     End Function
 
 End Class
