@@ -70,7 +70,7 @@ Namespace UI.Pages
                           PathHelper.ToUrl(strWorkFile),
                           strWorkGuid,
                           uplFile.ContentType,
-                          txtDescription.Text.Replace("""", "").Replace("'", ""),
+                          System.Web.HttpUtility.JavaScriptStringEncode(txtDescription.Text.Replace("""", "").Replace("'", "")),
                           uplFile.ContentLength,
                           System.Web.HttpUtility.HtmlEncode(strFileName).Replace("""", "").Replace("'", "")), True)
 
