@@ -14,6 +14,7 @@ Partial Public Class _summary
 	Protected Overrides Sub OnInit(ByVal e As EventArgs)
         Dim setupMaster As setup = CType(Me.Master, setup)
         setupMaster.StepName = "summary"
+        MyBase.OnInit(e)
 	End Sub
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
