@@ -299,6 +299,7 @@ Namespace Helper
         Public Function GetChangedBy(ByVal UserID As Integer, ByVal Name As String, ByVal DateStamp As Date, ByVal ShowByString As Boolean) As String
             Dim userCache As Model.User
             Dim arrUsers As Generic.Dictionary(Of Integer, Model.User)
+            Name = HttpContext.Current.Server.HtmlEncode(Name)
             If HttpContext.Current.Cache("usercache") Is Nothing Then
                 arrUsers = New Generic.Dictionary(Of Integer, Model.User)
                 userCache = UserManager.Get(UserID)
