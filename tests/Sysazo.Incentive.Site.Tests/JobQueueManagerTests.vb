@@ -77,5 +77,18 @@ Public Class JobQueueManagerTests
         Assert.Equal(1, CountingJob.Runs)
         Assert.Contains("Could not instantiate Sysazo.Incentive.Logic.NoSuchJob", objOutput.ToString())
         Assert.Contains("Job Failing failed", objOutput.ToString())
+
+        ' Without job.xml the console run ends, with no jobs to wait for.
+        IO.File.Delete(Path.Combine(strSettings, "job.xml"))
+        Console.SetOut(New StringWriter)
+        Try
+            Dim objManager As New JobQueueManager
+            objManager.StartJob()
+            objManager.CommandLine = True
+            objManager.ProcessJob()
+            objManager.StopJob()
+        Finally
+            Console.SetOut(objConsole)
+        End Try
     End Sub
 End Class

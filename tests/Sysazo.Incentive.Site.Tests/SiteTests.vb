@@ -112,6 +112,8 @@ Public Class SiteTests
         Assert.Equal("Yesterday", objHelper.GetDateLine(Date.UtcNow.AddDays(-1)))
         Dim objArticle As New Article With {.CreatedBy = -1, .CreatedName = "Bo", .Created = Date.UtcNow.AddMinutes(-1)}
         Assert.Equal("by Bo 1 minute ago", objHelper.GetByline(objArticle, ChangeItemType.CreatedBy))
+        objArticle.CreatedName = "Bo <Admin>"
+        Assert.Equal("by Bo &lt;Admin&gt; 1 minute ago", objHelper.GetByline(objArticle, ChangeItemType.CreatedBy))
     End Sub
 
     <Fact>
@@ -130,6 +132,10 @@ Public Class SiteTests
         Dim objDraft As WorkingCopyItem = objHelper.Get()
         Assert.Equal("<p>new</p>", objDraft.Body)
         Assert.Equal("a change", objDraft.Description)
+        ' A script wrapped in CDATA markers holds "]]>", which one CDATA section cannot.
+        Dim strScript As String = "<script>//<![CDATA[" & vbLf & "go();//]]></script>"
+        objHelper.Save(New WorkingCopyItem("Page", "a change", strScript, "1"), False)
+        Assert.Equal(strScript, objHelper.Get().Body)
         objHelper.Remove()
         Assert.Null(objHelper.Get())
     End Sub
