@@ -49,6 +49,8 @@ http {
   server {
     listen 127.0.0.1:$port;
     root $web;
+    # ASP.NET's host serves nothing from its reserved folders; Mono's does, so nginx refuses them.
+    location ~* ^/(bin|app_code|app_data|app_globalresources|app_localresources|app_browsers|app_webreferences)(/|\$) { return 404; }
     location / {
       fastcgi_pass 127.0.0.1:9000;
       include /etc/nginx/fastcgi_params;
