@@ -148,27 +148,7 @@ Namespace UI.Pages
 
             UserManager.InsertStatus(m_objUser.ID, txtStatus.Text)
 
-            If Cache("usercache") IsNot Nothing Then
-
-                Dim objUserList As Dictionary(Of Integer, User) = CType(Cache("usercache"), Dictionary(Of Integer, User))
-
-                SyncLock objUserList
-                    If objUserList.ContainsKey(m_objUser.ID) Then
-
-                        objUserList.Remove(m_objUser.ID)
-
-                        System.Web.HttpContext.Current.Cache.Insert("usercache", _
-                                                                    objUserList, _
-                                                                    Nothing, _
-                                                                    Cache.NoAbsoluteExpiration, _
-                                                                    Cache.NoSlidingExpiration, _
-                                                                    CacheItemPriority.NotRemovable, _
-                                                                    Nothing)
-
-                    End If
-                End SyncLock
-
-            End If
+            PageHelper.ClearUserFromCache(m_objUser.ID)
 
 
         End Sub
