@@ -63,7 +63,7 @@ Namespace UI.Pages
         Dim objAnchor As HtmlControls.HtmlAnchor = DirectCast(e.Item.FindControl("anchorItem"), HtmlControls.HtmlAnchor)
 
         objAnchor.InnerHtml = HttpUtility.HtmlEncode(objUser.Name.Ellipsis(40))
-        objAnchor.Attributes.Item("onclick") = String.Format("window.parent.TextEditor_InsertLinkToUser('{0}', '{1}');", strSlug, objUser.Name.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n"))
+        objAnchor.Attributes.Item("onclick") = String.Format("window.parent.TextEditor_InsertLinkToUser('{0}', '{1}');", strSlug, HttpUtility.JavaScriptStringEncode(objUser.Name))
         objAnchor = Nothing
 
       End If
