@@ -28,7 +28,8 @@ Public Class feedservice
         Dim arrOutput(3) As String
 
         If objItem IsNot Nothing Then
-            arrOutput(0) = String.Format("<h2 title=""{0}"">{1}</h2>", Server.HtmlEncode(Server.HtmlDecode(objItem.Title.StripTags())), Server.HtmlEncode(Server.HtmlDecode(objItem.Title.StripTags()).Ellipsis(22)))
+            Dim strTitle As String = Server.HtmlDecode(objItem.Title.StripTags())
+            arrOutput(0) = String.Format("<h2 title=""{0}"">{1}</h2>", Server.HtmlEncode(strTitle), Server.HtmlEncode(strTitle.Ellipsis(22)))
 
             arrOutput(1) = String.Format("<span class=""byline"">{0} <a href=""{1}"" alt="""" target=""_blank"">{1}</a>, {2} - <a href=""{3}"" alt=""{3}"" target=""_blank"">{4}</a></span>", Resources.incentive.From, SafeUrl(objItem.Feed.SiteUrl), objHelper.GetDateLine(objItem.Published), SafeUrl(objItem.ItemUrl), Resources.incentive.ReadOriginalPost)
             arrOutput(2) = Server.HtmlDecode(objItem.Body).StripTags().Ellipsis(200)
