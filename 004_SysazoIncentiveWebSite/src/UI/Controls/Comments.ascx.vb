@@ -49,15 +49,15 @@ Partial Public Class Comments
             End If
         End If
 
-        Dim objAccess As AccessMask = ContentManager.GetAccessMask(CurrentContentPage.ID)
-        Dim intCommentID As Integer
-
-        menu.Items.Add(New UI.MenuItem(Resources.incentive.Comments))
-
         If Me.CurrentContentPage Is Nothing Then
             Me.Visible = False
             Return
         End If
+
+        Dim objAccess As AccessMask = ContentManager.GetAccessMask(CurrentContentPage.ID)
+        Dim intCommentID As Integer
+
+        menu.Items.Add(New UI.MenuItem(Resources.incentive.Comments))
 
         Dim addComment As New UI.MenuItem
         With addComment
