@@ -434,6 +434,8 @@ Namespace Helper
                     Else
                         SourcePath = HttpContext.Current.Server.MapPath(HttpContext.Current.Server.UrlDecode(objXmlImage.GetAttribute("href")))
                     End If
+                    'Only an upload in the temp folder is taken in; the callers report the error as a file that could not be attached
+                    If Not IsInTempDir(SourcePath) Then Throw New IO.FileNotFoundException("The file is not an upload in the temp folder.", SourcePath)
                     If Not String.IsNullOrEmpty(objXmlImage.GetAttribute("tempname")) Then
                         .Title = objXmlImage.GetAttribute("tempname")
                     Else
@@ -495,7 +497,7 @@ Namespace Helper
                                 CType(objXmlImage.ParentNode, XmlElement).SetAttribute("href", objImage.Url)
                             End If
                             'Delete the folder if it is temp
-                            If Not String.IsNullOrEmpty(TempHtmlFolder) AndAlso IO.Directory.Exists(IO.Path.GetDirectoryName(TempHtmlFolder)) Then
+                            If Not String.IsNullOrEmpty(TempHtmlFolder) AndAlso IO.Directory.Exists(IO.Path.GetDirectoryName(TempHtmlFolder)) AndAlso IsInTempDir(IO.Path.GetDirectoryName(TempHtmlFolder)) Then
                                 IO.Directory.Delete(IO.Path.GetDirectoryName(TempHtmlFolder), True)
                             End If
                         Else
@@ -517,6 +519,11 @@ Namespace Helper
                 objXmlImage.RemoveAttribute("tempname")
             End If
         End Sub
+
+        'Whether the path lies below the temp folder, where AttachFile and UploadFlash keep the uploads
+        Private Shared Function IsInTempDir(ByVal FilePath As String) As Boolean
+            Return IO.Path.GetFullPath(FilePath).StartsWith(PathHelper.GetTempDir(False), StringComparison.OrdinalIgnoreCase)
+        End Function
 
         Public Function IsTagValid(ByVal Tag As String) As Boolean
             Dim Chars = SettingsManager.Get("general.tagconvert", "#,*@&""¤$<>")
