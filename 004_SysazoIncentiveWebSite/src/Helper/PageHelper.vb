@@ -350,6 +350,21 @@ Namespace Helper
             End If
         End Sub
 
+        ''' <summary>
+        ''' The token that the delete links (?action=delete) carry and that the deleting page compares: a random value kept in
+        ''' a cookie of the browser, so a link or image on another site cannot delete through the user's sign-in.
+        ''' </summary>
+        Public Shared Function DeleteToken() As String
+            Dim objCookie As HttpCookie = HttpContext.Current.Request.Cookies("incentivetoken")
+            If objCookie Is Nothing OrElse String.IsNullOrEmpty(objCookie.Value) Then
+                objCookie = New HttpCookie("incentivetoken", Guid.NewGuid.ToString("N")) With {.HttpOnly = True}
+                HttpContext.Current.Response.Cookies.Add(objCookie)
+                'Later calls in the same request read the same value (Mono's host does not copy a new response cookie to the request)
+                HttpContext.Current.Request.Cookies.Set(objCookie)
+            End If
+            Return objCookie.Value
+        End Function
+
         Public Shared Function GetTags(ByVal Tags As String) As List(Of String)
             Dim Out As New List(Of String)
             If Not String.IsNullOrEmpty(Tags) Then

@@ -97,7 +97,7 @@ Partial Public Class Comments
                 End If
 
             Case "delete"
-                If Integer.TryParse(Request.QueryString("commentid"), intCommentID) Then
+                If Integer.TryParse(Request.QueryString("commentid"), intCommentID) AndAlso Request.QueryString("token") = PageHelper.DeleteToken() Then
                     Dim objComment As Content = ContentManager.Get(intCommentID)
                     If objComment IsNot Nothing Then
                         If ContentManager.HasAccess(AccessMask.Administer, objComment.AccessMask) OrElse UserManager.CurrentUser.ID.Equals(objComment.CreatedBy) Then
@@ -251,7 +251,7 @@ Partial Public Class Comments
             End If
 
             If haseDeletePerm Then
-                commentHtml.AppendFormat("<a href=""{0}?commentid={1}&action=delete"" class=""edit"" onclick=""return window.confirm('{2}');"">{3}</a>" & vbCrLf, CurrentContentPage.Url, c.ID, Resources.incentive.DeleteComment, Resources.incentive.Delete)
+                commentHtml.AppendFormat("<a href=""{0}?commentid={1}&action=delete&token={4}"" class=""edit"" onclick=""return window.confirm('{2}');"">{3}</a>" & vbCrLf, CurrentContentPage.Url, c.ID, Resources.incentive.DeleteComment, Resources.incentive.Delete, PageHelper.DeleteToken())
             End If
 
             commentHtml.AppendFormat("<p class=""description"">{0}</p>", Helper.StringHelper.ConvertUrlsToLinks(c.Body))

@@ -63,7 +63,7 @@ Namespace UI.Pages
         Protected Overrides Sub OnInit(ByVal e As EventArgs)
             MyBase.OnInit(e)
             ctlTools.MenuReference = ctlMenu
-            If Request.QueryString("action") = "delete" Then
+            If Request.QueryString("action") = "delete" AndAlso Request.QueryString("token") = PageHelper.DeleteToken() Then
                 If ContentManager.HasAccess(CurrentContent.ID, AccessMask.Delete) Then
                     DeleteBlog()
                 End If

@@ -47,8 +47,8 @@ Partial Public Class BlogPost
         Dim _WorkingCopyHelper As New WorkingCopyHelper(CurrentContent, UserManager.CurrentUser)
         Dim _WorkingCopy As WorkingCopyItem = Nothing
 
-        ' Check if user wants to delete blog post
-        If Request.QueryString("action") = "delete" AndAlso ContentManager.HasAccess(AccessMask.Delete, CurrentContent.AccessMask) Then
+        ' Check if user wants to delete blog post (a comment's delete, with commentid, is the comments control's)
+        If Request.QueryString("action") = "delete" AndAlso String.IsNullOrEmpty(Request.QueryString("commentid")) AndAlso Request.QueryString("token") = PageHelper.DeleteToken() AndAlso ContentManager.HasAccess(AccessMask.Delete, CurrentContent.AccessMask) Then
             ContentManager.Delete(CurrentContent.Id, True)
             Response.Redirect(CurrentContent.Parent.Url)
         End If

@@ -35,7 +35,7 @@ Public Class FeedPage
         MyBase.OnInit(e)
         Me.ctlPageTools.MenuReference = Me.ctlMenu
 
-        If Request.QueryString("action") = "delete" AndAlso ContentManager.HasAccess(AccessMask.Delete, MyBase.CurrentContent.AccessMask) Then
+        If Request.QueryString("action") = "delete" AndAlso Request.QueryString("token") = PageHelper.DeleteToken() AndAlso ContentManager.HasAccess(AccessMask.Delete, MyBase.CurrentContent.AccessMask) Then
             ContentManager.Delete(MyBase.CurrentContent.ID, True)
             Response.Redirect(String.Format("{0}feeds", PathHelper.RootUrl))
         End If
@@ -93,7 +93,7 @@ Public Class FeedPage
         If ContentManager.HasAccess(AccessMask.Delete, MyBase.CurrentContent.AccessMask) Then
             Dim loDelete As New MenuItem
             With loDelete
-                .Url = String.Format("{0}?action=delete", MyBase.CurrentContent.Url)
+                .Url = String.Format("{0}?action=delete&token={1}", MyBase.CurrentContent.Url, PageHelper.DeleteToken())
                 .ClientClick = String.Format("return window.confirm('{0}');", Resources.incentive.DeleteFeedQuestion)
                 .Text = Resources.incentive.DeleteFeed
                 .Hotkey = "d"

@@ -112,9 +112,12 @@ Namespace UI.Pages
             ''The original URL. This is to check for possible redirects.
             m_strCurrentUrl = Me.CurrentContent.Url
 
-            ''Check for actions: They can delete this page when parameter action is set to delete.
+            ''Check for actions: They can delete this page when parameter action is set to delete and token is their delete token.
+            ''A comment's delete (with commentid) is the comments control's, which has redirected if it deleted.
             If Not String.IsNullOrEmpty(Me.Request.QueryString("action")) AndAlso _
                Me.Request.QueryString("action").Equals("delete") AndAlso _
+               String.IsNullOrEmpty(Me.Request.QueryString("commentid")) AndAlso _
+               Me.Request.QueryString("token") = PageHelper.DeleteToken() AndAlso _
                ContentManager.HasAccess(AccessMask.Delete, Me.CurrentContent.AccessMask) Then
                 ''We need to delete this page.
                 DeletePage()
@@ -349,7 +352,7 @@ Namespace UI.Pages
 
                 ''We want a confirm() here.
                 Dim mn As New MenuItem(Nothing, Resources.incentive.DeleteThisArticle, Nothing, "d", "#", Nothing)
-                mn.ClientClick = String.Format("if (window.confirm('{0}')){{document.location.href = '{1}?action=delete';}}", Resources.incentive.RemoveQuestion, Me.CurrentContent.Url)
+                mn.ClientClick = String.Format("if (window.confirm('{0}')){{document.location.href = '{1}?action=delete&token={2}';}}", Resources.incentive.RemoveQuestion, Me.CurrentContent.Url, PageHelper.DeleteToken())
                 mnParent.Items.Add(mn)
             End If
 
