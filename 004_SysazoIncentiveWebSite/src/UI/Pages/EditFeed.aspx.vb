@@ -391,10 +391,10 @@ Partial Public Class EditFeed
         If m_blnNewFeed Then
             flPackage = New FeedPackage
 
-            ' A new package gets an entry for Everyone with FullControl and an entry for the
-            ' creator with view, edit, add child and delete.
-            curACL.Add(New AccessControlEntry(Nothing, UserManager.Everyone.ID, AccessMask.All))
-            curACL.Add(New AccessControlEntry(UserManager.CurrentUser.ID, Nothing, AccessMask.Read Or AccessMask.Write Or AccessMask.Create Or AccessMask.Delete))
+            ' A new package gets an entry for Everyone with view and an entry for the creator with
+            ' FullControl.
+            curACL.Add(New AccessControlEntry(Nothing, UserManager.Everyone.ID, AccessMask.Read))
+            curACL.Add(New AccessControlEntry(UserManager.CurrentUser.ID, Nothing, AccessMask.All))
 
             With flPackage
                 .Title = txtTitle.Text
