@@ -47,8 +47,8 @@ Public Class CustomPageManager
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub InitCustomPageManager()
-        ' If custompage.xml is missing or fails to load, nothing is cached, so the field stays
-        ' Nothing and every new instance tries the load again.
+        ' If custompage.xml is missing, nothing is cached, so the field stays Nothing and every
+        ' new instance tries the load again; one that fails to load is cached without pages.
         If HttpContext.Current.Cache.Item("incentivecustompage") Is Nothing Then
             PopulateList()
         End If
@@ -140,11 +140,11 @@ Public Class CustomPageManager
 
             Dim xmlDoc As New Xml.XmlDocument()
             Try
-                ' A load failure is logged and nothing is cached.
+                ' A load failure is logged and the file counts as one without pages until it changes.
                 xmlDoc.Load(System.Web.HttpRuntime.AppDomainAppPath & "App_Data\settings\custompage.xml")
             Catch ex As Exception
                 Sysazo.Incentive.Web.UI.Managers.LoggingManager.Log("Unable to open custompage.xml", ex)
-                Return
+                xmlDoc.LoadXml("<pages />")
             End Try
 
             For Each element As Xml.XmlElement In xmlDoc.SelectNodes("//page")

@@ -102,6 +102,11 @@ Public Class SiteTests
         Assert.Equal(1, colTemplates.Count)
         Assert.Equal("project.ascx", colTemplates(0).Control)
         Assert.Equal("Person", objManager.GetName("person"))
+
+        ' A file that does not load (here cut off after its first page) offers no templates.
+        WriteSettingsFile("custompage.xml", "<pages><page id=""project"" enable=""1"" control=""project.ascx""><name lang=""en"">Project</name></page>")
+        HttpRuntime.Cache.Remove("incentivecustompage")
+        Assert.Empty(New CustomPageManager().GetTemplates(objArticle))
     End Sub
 
     <Fact>
