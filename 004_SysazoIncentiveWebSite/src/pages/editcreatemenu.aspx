@@ -10,9 +10,9 @@
             <asp:LinkButton ID="btnUncheckAll" runat="server" Text="Uncheck all"></asp:LinkButton>
         </incentive:FormBodyItem>
         <incentive:FormBodyItem ID="ctlApplyOn" runat="server" Text="Apply to">
-            <incentive:RadioButton ID="radThisPage" runat="server" Text="This page"></incentive:RadioButton>
-            <incentive:RadioButton ID="radSubPages" runat="server" Text="Sub pages"></incentive:RadioButton>
-            <incentive:RadioButton ID="radThisPageAndSubPages" runat="server" Text="This page and its sub pages"></incentive:RadioButton>
+            <incentive:RadioButton ID="radThisPage" runat="server" GroupName="applyon" Text="This page"></incentive:RadioButton>
+            <incentive:RadioButton ID="radSubPages" runat="server" GroupName="applyon" Text="Sub pages"></incentive:RadioButton>
+            <incentive:RadioButton ID="radThisPageAndSubPages" runat="server" GroupName="applyon" Text="This page and its sub pages"></incentive:RadioButton>
         </incentive:FormBodyItem>
         <incentive:Button ID="btnSave" runat="server" Text="<%$ Resources:incentive, Save %>"></incentive:Button>
         <incentive:Anchor ID="btnCancel" runat="server"><asp:Literal runat="server" Text="<%$ Resources:incentive, Cancel %>" /></incentive:Anchor>

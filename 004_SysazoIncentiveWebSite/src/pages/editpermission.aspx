@@ -6,8 +6,8 @@
             <uc:PermissionEditor ID="ctlPermissionEditor" runat="server"></uc:PermissionEditor>
         </incentive:FormBodyItem>
         <incentive:FormBodyItem ID="ctlApplyOn" runat="server" Text="Apply to">
-            <incentive:RadioButton ID="radThisPage" runat="server" Text="This page"></incentive:RadioButton>
-            <incentive:RadioButton ID="radThisPageAndSubPages" runat="server" Text="This page and its sub pages"></incentive:RadioButton>
+            <incentive:RadioButton ID="radThisPage" runat="server" GroupName="applyon" Text="This page"></incentive:RadioButton>
+            <incentive:RadioButton ID="radThisPageAndSubPages" runat="server" GroupName="applyon" Text="This page and its sub pages"></incentive:RadioButton>
         </incentive:FormBodyItem>
         <incentive:Button ID="btnSave" runat="server" Text="<%$ Resources:incentive, Save %>"></incentive:Button>
         <incentive:Anchor ID="lnkCancel" runat="server"><asp:Literal runat="server" Text="<%$ Resources:incentive, Cancel %>" /></incentive:Anchor>
