@@ -130,13 +130,14 @@ Namespace UI.Pages
       Next  'Each litm As ListItem In chkTemplate.Items
 
       ' Template IDs go as one ", "-joined string, empty when none is ticked.
+      Dim strTemplates As String = String.Join(", ", lstTemplates.ToArray)
       If Me.radSubPages.Checked Then
         ' Sub pages only: each child page takes the settings with the pages below it, this page keeps its own.
         For Each objChild As Model.Content In ContentManager.GetChildren(CurrentContent.ID, Model.ContentType.Article)
-          ContentManager.SetAllowedChildren(objChild.ID, True, objTypes, String.Join(", ", lstTemplates.ToArray))
+          ContentManager.SetAllowedChildren(objChild.ID, True, objTypes, strTemplates)
         Next
       Else
-        ContentManager.SetAllowedChildren(CurrentContent.ID, Me.radThisPageAndSubPages.Checked, objTypes, String.Join(", ", lstTemplates.ToArray))
+        ContentManager.SetAllowedChildren(CurrentContent.ID, Me.radThisPageAndSubPages.Checked, objTypes, strTemplates)
       End If
 
       Me.Response.Redirect(Me.CurrentContent.Url)
